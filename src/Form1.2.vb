@@ -51,8 +51,6 @@ Partial Public Class Form1
     Public dontDoSelectionChangeEvent As Boolean = False
     Private renameTextBox As New TextBox()
 
-    Public Const LineToXAxis As Integer = 60
-
     Private Sub DeleteSelectedPoints()
         Dim xz As Single, x, y As Integer
         xz = zoomfactor

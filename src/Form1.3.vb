@@ -2,14 +2,6 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' DimensionAddHor through DimensionAddAli must stay a contiguous range, because DrawPicture
-    ''' treats every stage from 71 to 74 as a manual-dimension stage. CropArea is 128, so it fails
-    ''' the upper check and is excluded.
-    ''' </summary>
-    Public Const MovePerpendicular_From = 52, DimensionAddHor = 71, DimensionAddAli = 74
-    Public Const LineToXAxis = 60, LineToYAxis = 65, [CropArea] = 128
-
-    ''' <summary>
     ''' Rebuilds the whole view in a new bitmap and assigns it to the picture box. Layers are drawn
     ''' in the order below, so later ones cover earlier ones.
     ''' </summary>

@@ -1,8 +1,6 @@
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Public Const LineToXAxis = 60
-
     Private Sub PictureBox1_MouseMove(sender As Object, e As EventArgs) Handles PictureBox1.MouseMove
         LocalMousePosition = PictureBox1.PointToClient(Cursor.Position)
         Dim pnt = transScrToReal(LocalMousePosition, 5)

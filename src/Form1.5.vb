@@ -66,10 +66,10 @@ Partial Public Class Form1
                         zoomfactor = zoomfactor2
                     End If
 
-                    ' Chosen so that xc*zoomfactor + picx equals half the box width. For example,
-                    ' width 800, xc 10 and zoom 4 give picx 360.
-                    picx = (PictureBox1.Width / 2) - xc * zoomfactor
-                    picy = (PictureBox1.Height / 2) - yc * zoomfactor
+                    ' Chosen so that xc*zoomfactor + ax equals half the box width. For example,
+                    ' width 800, xc 10 and zoom 4 give ax 360.
+                    ax = (PictureBox1.Width / 2) - xc * zoomfactor
+                    ay = (PictureBox1.Height / 2) - yc * zoomfactor
 
                     DrawPicture(Nothing, 0, 0)
                 End If
@@ -86,7 +86,7 @@ Partial Public Class Form1
 
                 ElseIf ActionStage = 76 Then
                     SaveForUndo(True)
-                    index = GetSelectedManualDimension(LocalMousePosition.X, LocalMousePosition.Y, zoomfactor, picx, picy)
+                    index = GetSelectedManualDimension(LocalMousePosition.X, LocalMousePosition.Y, zoomfactor, ax, ay)
                     DeleteManualDimension(index)
                     DrawPicture(Nothing, 0, 0)
 

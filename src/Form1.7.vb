@@ -3,8 +3,6 @@ Imports System.IO
 Partial Public Class Form1
     Inherits Form
 
-    Public Const LineToXAxis = 60
-
     ''' <summary>
     ''' Rebuilds the two point lists of one set. pc gets points from the roll-corrected distance a,
     ''' and pr gets points from the raw mm. Notes are placed too, and both steps use the set's

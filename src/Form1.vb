@@ -122,6 +122,11 @@ Partial Public Class Form1
     ''' as DimensionEnd, so the two cannot be told apart by value.
     ''' </summary>
     Public Const DimensionStart As Integer = 70
+    ''' <summary>
+    ''' DimensionAddHor through DimensionAddAli must stay a contiguous range, because DrawPicture
+    ''' treats every stage from 71 to 74 as a manual-dimension stage. CropArea is 128, so it fails
+    ''' the upper check and is excluded.
+    ''' </summary>
     Public Const DimensionAddHor As Integer = 71
     Public Const DimensionAddVer As Integer = 72
     Public Const DimensionMeasure As Integer = 73

@@ -1,0 +1,3 @@
+Public Class Progress
+
+End Class

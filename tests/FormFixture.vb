@@ -1,0 +1,39 @@
+''' <summary>
+''' The program's own window (the My.Forms default instance), shown once without a modal dialog,
+''' and helpers that feed it scan files.
+''' </summary>
+Public Module FormFixture
+
+    Public ReadOnly ExampleRoom As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "room.txt")
+
+    Public Function MainForm() As _ralleRio.Form1
+        Dim f = Global._ralleRio.My.MyProject.Forms.Form1
+        If Not f.Visible Then
+            f.Show()
+            Application.DoEvents()
+        End If
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' Calls a Private member of the window, such as a handler the designer wires.
+    ''' </summary>
+    Public Function CallPrivate(target As Object, name As String, ParamArray args() As Object) As Object
+        Dim m = target.GetType().GetMethods(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).
+            First(Function(x) x.Name = name AndAlso x.GetParameters().Length = args.Length)
+        Dim result = m.Invoke(target, args)
+        Application.DoEvents()
+        Return result
+    End Function
+
+    Public Sub OpenScan(f As _ralleRio.Form1, fileName As String)
+        CallPrivate(f, "openTXTfile", fileName)
+    End Sub
+
+    Public Function LoadedRoom() As _ralleRio.Form1
+        Dim f = MainForm()
+        OpenScan(f, ExampleRoom)
+        Return f
+    End Function
+
+End Module
