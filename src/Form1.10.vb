@@ -688,7 +688,7 @@ Partial Public Class Form1
         GetSelectedPointFromSelectedSets = minpoint
     End Function
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs)
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
 
     End Sub
 
@@ -788,7 +788,7 @@ Partial Public Class Form1
     ''' Undo is saved even when nothing is selected. Sets is rebuilt without the selected indices,
     ''' keeping the order of the rest; later sets move down to fill the gaps.
     ''' </summary>
-    Private Sub DeleteToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles DeleteToolStripMenuItem1.Click
+    Private Sub DeleteToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles DeleteToolStripMenuItem1.Click, DeleteToolStripMenuItem.Click
         SaveForUndo(True)
 
         If nselsets <> -1 Then

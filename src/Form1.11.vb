@@ -124,7 +124,7 @@ Partial Public Class Form1
         My.Forms.FormReleasesOverview.ShowDialog()
     End Sub
 
-    Private Sub DXFSettingsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DXFSettingsToolStripMenuItem.Click
+    Private Sub DXFSettingsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DXFSettingsToolStripMenuItem.Click, OptionsToolStripMenuItem.Click
 
         ' Using disposes the dialog once it closes. Passing Me makes this form its owner.
         Using f As New DXFSettings

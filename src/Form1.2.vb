@@ -348,7 +348,7 @@ Partial Public Class Form1
                 ActionStage = 0
                 Label6.Text = My.Resources.YouSelected & getNamesOfSelectedsets() & "." _
                  & Environment.NewLine & My.Resources._1SpaceAlign2SpacesMove3SpacesRotate
-            ElseIf ActionStage = DimensionStart Then
+            ElseIf ActionStage = LineToYAxis Then
                 If nselsets >= 0 Then
                     Dim p As MyPoint
                     p.X = 0

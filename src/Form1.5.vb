@@ -383,7 +383,7 @@ Partial Public Class Form1
                         Next
                     End If
 
-                ElseIf ActionStage = LineToXAxis Or ActionStage = DimensionStart Then
+                ElseIf ActionStage = Idle Or ActionStage = Selected_Set Then
 
 
                     If ActionStage <> LineToXAxis And ActionStage <> LineToYAxis And ActionStage <> 5 Then
