@@ -1,3 +1,5 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The program's own window (the My.Forms default instance), shown once without a modal dialog,
 ''' and helpers that feed it scan files.
@@ -26,6 +28,10 @@ Public Module FormFixture
         Return result
     End Function
 
+    Public Function GetPrivate(target As Object, name As String) As Object
+        Return target.GetType().GetField(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(target)
+    End Function
+
     Public Sub OpenScan(f As _ralleRio.Form1, fileName As String)
         CallPrivate(f, "openTXTfile", fileName)
     End Sub
@@ -34,6 +40,33 @@ Public Module FormFixture
         Dim f = MainForm()
         OpenScan(f, ExampleRoom)
         Return f
+    End Function
+
+    ''' <summary>
+    ''' Runs action while a timer answers every message box or dialog it opens with answer, and
+    ''' returns the texts those boxes showed.
+    ''' </summary>
+    Public Function AnswerDialogs(action As Action, Optional answer As DialogResult = DialogResult.OK) As List(Of String)
+        Dim shown As New List(Of String)
+        Dim main = MainForm()
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If frm IsNot main AndAlso frm.Modal Then
+                                       shown.Add(String.Join(" ", frm.Controls.Cast(Of Control).Select(Function(c) c.Text)) & " " & frm.Text)
+                                       frm.DialogResult = answer
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            action()
+        Finally
+            t.Stop()
+            t.Dispose()
+        End Try
+        Application.DoEvents()
+        Return shown
     End Function
 
 End Module
