@@ -8,10 +8,10 @@ Public Class BuildTests
         Assert.False(String.IsNullOrEmpty(f.FileToolStripMenuItem.Text))
         Assert.Equal("Raw", f.CheckBox1.Text)
         Assert.True(f.ListView1.Width > 0 AndAlso f.ListView1.Height > 0)
-        If f.Sets Is Nothing Then
-            Assert.False(f.PictureBox1.Visible)
-            Assert.True(f.TextHelp.Visible)
-        End If
+        Dim resources As New System.ComponentModel.ComponentResourceManager(GetType(_ralleRio.Form1))
+        Assert.Equal(False, resources.GetObject("PictureBox1.Visible"))
+        Assert.NotEqual(False, resources.GetObject("TextHelp.Visible"))
+        Assert.Contains("File > Open", resources.GetString("TextHelp.Text"))
         Assert.True(f.PictureBox1.Width > f.ListView1.Width)
     End Sub
 
