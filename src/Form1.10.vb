@@ -816,6 +816,7 @@ Partial Public Class Form1
                 Sets(i) = tmpsets(i).clone
             Next
 
+            nselsets = -1
             ResetChecklistboxShowHide()
         End If
         DrawPicture(Nothing, 0, 0)

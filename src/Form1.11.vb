@@ -192,7 +192,7 @@ Partial Public Class Form1
         If frmRename.ShowDialog() = DialogResult.OK Then
             ' Surrounding spaces are trimmed before the name is stored.
             Dim newname As String = frmRename.TextBox1.Text.Trim
-            Dim index As Integer = ListView1.SelectedItems(0).Index
+            Dim index As Integer = lvit.Index
             ' ListView item i shows Sets(i + 1).
             Sets(index + 1).name = newname
             ListView1.Items(index).Text = newname
@@ -214,7 +214,7 @@ Partial Public Class Form1
 
         If frmRename.ShowDialog() = DialogResult.OK Then
             Dim newname As String = frmRename.TextBox1.Text.Trim
-            Dim index As Integer = ListView1.SelectedItems(0).Index
+            Dim index As Integer = lvit.Index
             Sets(index + 1).name = newname
             ListView1.Items(index).Text = newname
         End If

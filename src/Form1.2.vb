@@ -305,6 +305,7 @@ Partial Public Class Form1
                     For i = 0 To ind
                         Sets(i) = TempAr(i).clone
                     Next
+                    nselsets = -1
                     ResetChecklistboxShowHide()
                 End If
 
