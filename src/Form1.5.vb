@@ -383,7 +383,7 @@ Partial Public Class Form1
                         Next
                     End If
 
-                ElseIf ActionStage = Idle Or ActionStage = Selected_Set Then
+                ElseIf ActionStage = LineToXAxis Or ActionStage = DimensionStart Then
 
 
                     If ActionStage <> LineToXAxis And ActionStage <> LineToYAxis And ActionStage <> 5 Then
@@ -405,9 +405,6 @@ Partial Public Class Form1
                             ' GetSelectedSet gave -1 (no set hit), so the slot just taken is given
                             ' back.
                             If SelectedSet(nselsets) = -1 Then nselsets = nselsets - 1
-                            ' A picked set starts stage 1, where the space bar offers align, move
-                            ' and rotate, as a selection in the list does.
-                            If nselsets >= 0 Then ActionStage = Selected_Set
 
                             listview1UpdateHighilight()
                             Label6.Text = My.Resources.YouSelected + getNamesOfSelectedsets()
