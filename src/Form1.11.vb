@@ -165,8 +165,10 @@ Partial Public Class Form1
     Private Sub NumericCAL0_ValueChanged(sender As Object, e As EventArgs) Handles NumericCAL0.ValueChanged
 
         ' Calibration changes rebuild the data before redrawing.
-        BuildData(True)
-        DrawPicture(Nothing, 0, 0)
+        If Not IsNothing(Sets) Then
+            BuildData(True)
+            DrawPicture(Nothing, 0, 0)
+        End If
     End Sub
 
     Private Sub NumIncrementMove_ValueChanged(sender As Object, e As EventArgs) Handles NumIncrementMove.ValueChanged

@@ -32,7 +32,7 @@ Partial Public Class Form1
 
                 If (My.Computer.FileSystem.DirectoryExists(folder1)) Then
                     Dim files1() As String = System.IO.Directory.GetFiles(folder1, "*.txt")
-                    If files1.GetUpperBound(0) > 0 Then
+                    If files1.Length > 0 Then
                         CancelPressed = False
                         Progress.Label1.Text = My.Resources.Found & files1.GetUpperBound(0) & " txt files"
                         Progress.Label2.Text = My.Resources.GeneratingImages
@@ -86,11 +86,11 @@ Partial Public Class Form1
                     MsgBox(My.Resources.SomethingWentWrongDirectoryDoesNotExistChooseAgain)
                 End If
             End If
+            ' Leaves no scan loaded, which the check at the top needs before this can run again.
+            Sets = Nothing '21Sep21
         Else
             MsgBox(My.Resources.RestartrallerioAppAndRunThisFunctionBeforeLoadingAFile)
         End If
-        ' Leaves no scan loaded, which the check at the top needs before this can run again.
-        Sets = Nothing '21Sep21
     End Sub
 
     ''' <summary>

@@ -1,0 +1,225 @@
+Imports System.Globalization
+
+''' <summary>
+''' Issue 3: scan files (open, drop, recent files, import, thumbnails) and the view and filter
+''' controls, through the handlers the window wires.
+''' </summary>
+<Collection("Form1")>
+Public Class ScanFileTests
+    Implements IDisposable
+
+    Private ReadOnly folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ScanFileTests", Guid.NewGuid().ToString("N"))).FullName
+
+    ''' <summary>
+    ''' A test that leaves no scan loaded (thumbnails, CAL0) loads the example again: the drawing
+    ''' stays shown, and other tests expect a hidden drawing when no scan is loaded.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(folder, True)
+        If MainForm().Sets Is Nothing Then LoadedRoom()
+    End Sub
+
+    ''' <summary>
+    ''' A one-scan file of a rectangular room 2 halfW x 2 halfH mm, 200 readings a turn, each
+    ''' off the wall by up to noise mm.
+    ''' </summary>
+    Private Shared Function WriteScan(folder As String, name As String, halfW As Double, halfH As Double, Optional noise As Integer = 0) As String
+        Dim lines As New List(Of String) From {"Sample 2d Scanner file-1-units:mm"}
+        For i = 0 To 199
+            Dim a As Double = i * 1.8
+            Dim r As Double = a * Math.PI / 180
+            Dim d As Double = Math.Min(halfW / Math.Max(Math.Abs(Math.Cos(r)), 0.000001), halfH / Math.Max(Math.Abs(Math.Sin(r)), 0.000001))
+            If noise > 0 Then d += (i * 37) Mod (2 * noise + 1) - noise
+            lines.Add(String.Format(CultureInfo.InvariantCulture, "{0},{1:0.000},{2:0.0},0.0,D:{3:0.000}m,195", i * 160, a, d, d / 1000))
+        Next
+        Dim p = Path.Combine(folder, name)
+        File.WriteAllLines(p, lines)
+        Return p
+    End Function
+
+    Private Shared Function Recent() As Specialized.StringCollection
+        Return Global._ralleRio.My.Settings.RecentFiles
+    End Function
+
+    Private Shared Function Drop(f As _ralleRio.Form1, fileName As String) As List(Of String)
+        Dim data As New DataObject(DataFormats.FileDrop, New String() {fileName})
+        Return AnswerDialogs(Sub() CallPrivate(f, "PictureBox1_DragDrop", f.PictureBox1, New DragEventArgs(data, 0, 10, 10, DragDropEffects.Copy, DragDropEffects.Copy)))
+    End Function
+
+    ''' <summary>
+    ''' Runs action while a timer answers the file dialog it opens as a user does (fileName typed
+    ''' in the name box, then Open) and every other dialog with OK; returns the other dialogs' texts.
+    ''' </summary>
+    Private Shared Function PickFile(fileName As String, action As Action) As List(Of String)
+        Dim shown As New List(Of String)
+        Dim main = MainForm()
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If frm Is main OrElse Not frm.Modal Then Continue For
+                                   Dim all = Descendants(frm)
+                                   Dim open = all.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Open")
+                                   Dim label = all.OfType(Of Label).FirstOrDefault(Function(l) l.Text = "File name:")
+                                   If open IsNot Nothing AndAlso label IsNot Nothing Then
+                                       Dim nameBox = all.OfType(Of ComboBox).OrderBy(Function(c) Math.Abs(c.Top - label.Top)).First()
+                                       nameBox.Text = fileName
+                                       open.PerformClick()
+                                   Else
+                                       shown.Add(String.Join(" ", frm.Controls.Cast(Of Control).Select(Function(c) c.Text)) & " " & frm.Text)
+                                       frm.DialogResult = DialogResult.OK
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            action()
+        Finally
+            t.Stop()
+            t.Dispose()
+        End Try
+        Application.DoEvents()
+        Return shown
+    End Function
+
+    Private Shared Function Descendants(c As Control) As List(Of Control)
+        Dim result As New List(Of Control)
+        For Each child As Control In c.Controls
+            result.Add(child)
+            result.AddRange(Descendants(child))
+        Next
+        Return result
+    End Function
+
+    Private Shared Function Thumbnails(f As _ralleRio.Form1, pick As String) As List(Of String)
+        Return PickFile(pick, Sub() CallPrivate(f, "GenerateThmubnailImagesInAFolderToolStripMenuItem_Click", f.GenerateThmubnailImagesInAFolderToolStripMenuItem, EventArgs.Empty))
+    End Function
+
+    <Fact>
+    Public Sub DroppingAScanShowsItNamesItAndPutsItOnTopOfTheRecentFiles()
+        Dim f = MainForm()
+        Dim a = WriteScan(folder, "a.txt", 2000, 1500)
+        Dim b = WriteScan(folder, "b.txt", 1000, 2500)
+        Assert.Empty(Drop(f, a))
+        Assert.Empty(Drop(f, b))
+        Assert.Empty(Drop(f, a))
+        Assert.Equal(1, f.Sets.GetUpperBound(0))
+        Assert.True(f.Sets(1).pc.Length > 100)
+        Assert.Equal(1, f.ListView1.Items.Count)
+        Assert.True(f.PictureBox1.Visible)
+        Assert.EndsWith(a, f.Text)
+        Assert.Equal(a, Recent()(0))
+        Assert.Equal(b, Recent()(1))
+        Assert.Equal(1, Recent().Cast(Of String).Count(Function(s) s = a))
+        Dim entries = f.FileToolStripMenuItem.DropDownItems.OfType(Of ToolStripMenuItem).Select(Function(i) i.Text).ToList()
+        Assert.True(entries.IndexOf(a) >= 0 AndAlso entries.IndexOf(a) < entries.IndexOf(b))
+    End Sub
+
+    <Fact>
+    Public Sub ARecentEntryThatIsNoLongerAScanIsRefusedAndLeavesTheList()
+        Dim f = MainForm()
+        Dim p = WriteScan(folder, "changed.txt", 2000, 1500)
+        OpenScan(f, p)
+        Dim loaded = f.Sets
+        File.WriteAllText(p, "shopping list" & Environment.NewLine & "milk")
+        Dim entry = f.FileToolStripMenuItem.DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = p)
+        Dim shown = AnswerDialogs(Sub() entry.PerformClick())
+        Assert.Single(shown)
+        Assert.DoesNotContain(p, Recent().Cast(Of String))
+        Assert.DoesNotContain(p, f.FileToolStripMenuItem.DropDownItems.OfType(Of ToolStripMenuItem).Select(Function(i) i.Text))
+        Assert.Same(loaded, f.Sets)
+    End Sub
+
+    <Fact>
+    Public Sub ImportingASecondFileAddsItsSetsToTheLoadedOnes()
+        Dim f = LoadedRoom()
+        Dim p = WriteScan(folder, "more.txt", 2000, 1500)
+        Dim shown = PickFile(p, Sub() CallPrivate(f, "ImportToolStripMenuItem_Click", f.ImportToolStripMenuItem, EventArgs.Empty))
+        Assert.Empty(shown)
+        Assert.Equal(3, f.Sets.GetUpperBound(0))
+        Assert.True(f.Sets(3).pc.Length > 100)
+        Assert.Equal(3, f.ListView1.Items.Count)
+        Assert.Equal(f.Sets(3).name, f.ListView1.Items(2).Text)
+    End Sub
+
+    <Fact>
+    Public Sub ThumbnailsGiveOneJpegBesideEachScanOfTheFolder()
+        Dim f = MainForm()
+        f.Sets = Nothing
+        Dim a = WriteScan(folder, "a.txt", 2000, 1500)
+        WriteScan(folder, "b.txt", 1000, 2500)
+        File.WriteAllText(Path.Combine(folder, "readme.txt"), "not a scan")
+        Dim shown = Thumbnails(f, a)
+        Assert.Single(shown)
+        Assert.Equal({"a.jpg", "b.jpg"}, Directory.GetFiles(folder, "*.jpg").Select(Function(x) Path.GetFileName(x)).OrderBy(Function(x) x))
+        Using img = Drawing.Image.FromFile(Path.Combine(folder, "a.jpg"))
+            Assert.Equal(1000, img.Width)
+        End Using
+        Assert.Null(f.Sets)
+    End Sub
+
+    <Fact>
+    Public Sub ThumbnailsOfAFolderWithOneScanGiveItsJpeg()
+        Dim f = MainForm()
+        f.Sets = Nothing
+        Dim a = WriteScan(folder, "only.txt", 2000, 1500)
+        Thumbnails(f, a)
+        Assert.True(File.Exists(Path.Combine(folder, "only.jpg")))
+    End Sub
+
+    <Fact>
+    Public Sub ThumbnailsWithAScanLoadedGiveTheMessageAndKeepTheScan()
+        Dim f = LoadedRoom()
+        Dim shown = AnswerDialogs(Sub() CallPrivate(f, "GenerateThmubnailImagesInAFolderToolStripMenuItem_Click", f.GenerateThmubnailImagesInAFolderToolStripMenuItem, EventArgs.Empty))
+        Assert.Single(shown)
+        Assert.NotNull(f.Sets)
+        Assert.Equal(2, f.Sets.GetUpperBound(0))
+    End Sub
+
+    <Fact>
+    Public Sub ASmallerTraceDistanceGivesMoreTracedLines()
+        Dim f = MainForm()
+        Dim old = f.TraceLinesMaxDistNUP.Value
+        OpenScan(f, WriteScan(folder, "noisy.txt", 2000, 1500, 4))
+        Try
+            f.TraceLinesMaxDistNUP.Value = 15
+            Dim wide = f.Sets(1).LinesC.Length
+            f.TraceLinesMaxDistNUP.Value = 1
+            Application.DoEvents()
+            Assert.Equal(1.0F, f.TraceMaxDist)
+            Assert.True(f.Sets(1).LinesC.Length > wide, wide & " -> " & f.Sets(1).LinesC.Length)
+        Finally
+            f.TraceLinesMaxDistNUP.Value = old
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheLongShotFilterWithALowLimitLeavesFewerPoints()
+        Dim f = LoadedRoom()
+        Dim old = f.LongShotLimit.Value
+        Dim before = f.Sets(1).pc.Length + f.Sets(2).pc.Length
+        Try
+            f.LongShotLimit.Value = 2500
+            f.CBOX_LongShot.Checked = True
+            Application.DoEvents()
+            Dim after = f.Sets(1).pc.Length + f.Sets(2).pc.Length
+            Assert.True(after < before AndAlso after > 10, before & " -> " & after)
+            Assert.True(f.Sets(1).pc.All(Function(p) p.dist <= 2500))
+        Finally
+            f.CBOX_LongShot.Checked = False
+            f.LongShotLimit.Value = old
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ChangingCal0BeforeAScanIsLoadedDoesNotFail()
+        Dim f = MainForm()
+        f.Sets = Nothing
+        Dim old = f.NumericCAL0.Value
+        Try
+            f.NumericCAL0.Value = old + 1
+        Finally
+            f.NumericCAL0.Value = old
+        End Try
+    End Sub
+
+End Class
