@@ -295,33 +295,39 @@ Partial Public Class Form1
         SaveFileDialog1.Filter = "DXF Files (*.dxf)|*.dxf"
 
         If (SaveFileDialog1.ShowDialog() = DialogResult.OK) Then
-            Dim fileName = SaveFileDialog1.FileName
             My.Settings.LastUsedPath = Path.GetDirectoryName(SaveFileDialog1.FileName)
+            ExportDXFToFile(SaveFileDialog1.FileName)
+        End If
 
+    End Sub
 
-            Dim txt As String
-            ' UTF-8 without a byte order mark, so no BOM bytes precede the DXF text.
-            Dim utf8WithoutBomNoEmitter As UTF8Encoding = New UTF8Encoding(False)
-            Dim IncludedSets(0) As SetsOfData
-            Dim setIndex As Integer = 0
-            ' Index 0 of IncludedSets stays empty so the visible sets keep the 1-based layout of
-            ' Sets.
-            For ind = 1 To myub(Sets)
-                If Sets(ind).visible Then
-                    setIndex += 1
-                    ReDim Preserve IncludedSets(setIndex)
-                    IncludedSets(setIndex) = Sets(ind).Clone
-                End If
-            Next
-            txt = GenerateDXF(pmin.X, pmax.X, pmin.Y, pmax.Y, IncludedSets)
-            ' Export is skipped with a message when the target cannot be opened exclusively. A
-            ' file that does not exist yet counts as writable.
-            If Not IsFileInUse(fileName) Then
-                My.Computer.FileSystem.WriteAllText(fileName, txt, False, utf8WithoutBomNoEmitter)
-            Else
-                MsgBox(fileName & My.Resources.IsLockedByAnotherApplication)
+    ''' <summary>
+    ''' Writes the visible sets to fileName, as File > Export DXF... does once its dialog is
+    ''' answered.
+    ''' </summary>
+    Public Sub ExportDXFToFile(fileName As String)
+
+        Dim txt As String
+        ' UTF-8 without a byte order mark, so no BOM bytes precede the DXF text.
+        Dim utf8WithoutBomNoEmitter As UTF8Encoding = New UTF8Encoding(False)
+        Dim IncludedSets(0) As SetsOfData
+        Dim setIndex As Integer = 0
+        ' Index 0 of IncludedSets stays empty so the visible sets keep the 1-based layout of
+        ' Sets.
+        For ind = 1 To myub(Sets)
+            If Sets(ind).visible Then
+                setIndex += 1
+                ReDim Preserve IncludedSets(setIndex)
+                IncludedSets(setIndex) = Sets(ind).Clone
             End If
-
+        Next
+        txt = GenerateDXF(pmin.X, pmax.X, pmin.Y, pmax.Y, IncludedSets)
+        ' Export is skipped with a message when the target cannot be opened exclusively. A
+        ' file that does not exist yet counts as writable.
+        If Not IsFileInUse(fileName) Then
+            My.Computer.FileSystem.WriteAllText(fileName, txt, False, utf8WithoutBomNoEmitter)
+        Else
+            MsgBox(fileName & My.Resources.IsLockedByAnotherApplication)
         End If
 
     End Sub
@@ -454,6 +460,8 @@ Partial Public Class Form1
         End If
         Dim localfilename = Path.Combine(undofolder, "Undo" & LoadIndex.ToString & ".dat")
         If File.Exists(localfilename) Then
+            ' The state being undone goes into the current slot, where Redo finds it.
+            If Not JustLoadWithoutDecrementForSpecialCase Then SaveForUndo(False)
             openDATFile(localfilename, False, False)
             UndoIndex = LoadIndex
             Label6.Text = My.Resources.UndoDoneUndoIndex & UndoIndex

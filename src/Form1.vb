@@ -65,7 +65,7 @@ Partial Public Class Form1
     ''' Byte, so this count of decimal places cannot be negative and tops out at 255.
     ''' </summary>
     Public DecimalPlaces As Byte
-    Public UndoIndex As Integer
+    Public UndoIndex As Integer = 1
     ''' <summary>
     ''' Byte like ActionStage, so stage values stored here must also stay within 0 to 255.
     ''' </summary>

@@ -806,9 +806,9 @@ Module Module1
         s(54) = "999"
         s(55) = "12kai22einaitacenterxkaiygiareplace"
         s(56) = "12"
-        s(57) = MyCstr(xmid)
+        s(57) = DxfCstr(xmid)
         s(58) = "22"
-        s(59) = MyCstr(ymid)
+        s(59) = DxfCstr(ymid)
         s(60) = "13"
         s(61) = "0"
         s(62) = "23"
@@ -834,7 +834,7 @@ Module Module1
         s(82) = "37"
         s(83) = "0"
         s(84) = "40"
-        s(85) = MyCstr(yview)
+        s(85) = DxfCstr(yview)
         s(86) = "999"
         s(87) = "to40einaitoipsosgiareplace"
         ' Group 41 is the viewport aspect ratio, written as a fixed value whatever the window's
@@ -3977,16 +3977,16 @@ Module Module1
             s1 += "6" + Environment.NewLine
             s1 += "CONTINUOUS" + Environment.NewLine
             s1 += "10" + Environment.NewLine
-            s1 += MyCstr(-insertpoint.X) + Environment.NewLine
+            s1 += DxfCstr(-insertpoint.X) + Environment.NewLine
             s1 += "20" + Environment.NewLine
             ' Line j is placed (j - 1) × 1.5 × text_height from the negated insert Y. With height
             ' 100 the first line sits at -150, the second at the insert point and the third at
             ' +150, so each later line sits higher.
-            s1 += MyCstr(-insertpoint.Y + (j - 1) * 1.5 * text_height) + Environment.NewLine
+            s1 += DxfCstr(-insertpoint.Y + (j - 1) * 1.5 * text_height) + Environment.NewLine
             s1 += "30" + Environment.NewLine
             s1 += "0.0" + Environment.NewLine
             s1 += "40" + Environment.NewLine  ' Text height
-            s1 += MyCstr(text_height) + Environment.NewLine
+            s1 += DxfCstr(text_height) + Environment.NewLine
             s1 += "1" + Environment.NewLine  ' Text string
             s1 += s3(j) + Environment.NewLine
 
@@ -4017,13 +4017,13 @@ Module Module1
         s1 += "6" + Environment.NewLine
         s1 += "CONTINUOUS" + Environment.NewLine
         s1 += "10" + Environment.NewLine
-        s1 += MyCstr(-insertpoint.X * DXFUnitsDivision) + Environment.NewLine
+        s1 += DxfCstr(-insertpoint.X * DXFUnitsDivision) + Environment.NewLine
         s1 += "20" + Environment.NewLine
-        s1 += MyCstr(-insertpoint.Y * DXFUnitsDivision) + Environment.NewLine
+        s1 += DxfCstr(-insertpoint.Y * DXFUnitsDivision) + Environment.NewLine
         s1 += "30" + Environment.NewLine
         s1 += "0.0" + Environment.NewLine
         s1 += "40" + Environment.NewLine  ' Text height
-        s1 += MyCstr(text_height) + Environment.NewLine
+        s1 += DxfCstr(text_height) + Environment.NewLine
         s1 += "1" + Environment.NewLine  ' Text string
         s1 += text + Environment.NewLine
 
@@ -4032,9 +4032,9 @@ Module Module1
         s1 += "72" + Environment.NewLine
         s1 += "1" + Environment.NewLine
         s1 += "11" + Environment.NewLine
-        s1 += MyCstr(-insertpoint.X * DXFUnitsDivision) + Environment.NewLine
+        s1 += DxfCstr(-insertpoint.X * DXFUnitsDivision) + Environment.NewLine
         s1 += "21" + Environment.NewLine
-        s1 += MyCstr(-insertpoint.Y * DXFUnitsDivision) + Environment.NewLine
+        s1 += DxfCstr(-insertpoint.Y * DXFUnitsDivision) + Environment.NewLine
         s1 += "31" + Environment.NewLine
         s1 += "0.0" + Environment.NewLine
         s1 += "73" + Environment.NewLine
@@ -4060,14 +4060,14 @@ Module Module1
         End If
 
         s += "10" + Environment.NewLine
-        s += MyCstr(-x * DXFUnitsDivision) + Environment.NewLine
+        s += DxfCstr(-x * DXFUnitsDivision) + Environment.NewLine
         s += "20" + Environment.NewLine
-        s += MyCstr(-y * DXFUnitsDivision) + Environment.NewLine
+        s += DxfCstr(-y * DXFUnitsDivision) + Environment.NewLine
         s += "30" + Environment.NewLine
         s += "0.0" + Environment.NewLine
 
         s += "40" + Environment.NewLine
-        s += MyCstr(r * DXFUnitsDivision) + Environment.NewLine
+        s += DxfCstr(r * DXFUnitsDivision) + Environment.NewLine
 
         Return s
     End Function
@@ -4177,10 +4177,10 @@ Module Module1
             ' Both coordinates are negated and then scaled. On screen, transformX mirrors X and
             ' screen Y grows downward, while DXF Y grows upward, so negating X and Y makes the
             ' export look as it does on screen. X = 1250 with "m" selected becomes -1.25 before
-            ' MyCstr rounds it.
-            s += MyCstr(-p(i).X * DXFUnitsDivision) + Environment.NewLine
+            ' DxfCstr rounds it.
+            s += DxfCstr(-p(i).X * DXFUnitsDivision) + Environment.NewLine
             s += "20" + Environment.NewLine
-            s += MyCstr(-p(i).Y * DXFUnitsDivision) + Environment.NewLine
+            s += DxfCstr(-p(i).Y * DXFUnitsDivision) + Environment.NewLine
 
             s += "30" + Environment.NewLine
             s += "0.0" + Environment.NewLine
@@ -4623,13 +4623,21 @@ Module Module1
     End Function
 
     ''' <summary>
-    ''' Every number written to the screen and to the DXF passes through here. It is rounded to
-    ''' Form1.DecimalPlaces with midpoints going to even, and formatted with the invariant culture
-    ''' so the decimal separator is always a dot whatever the Windows locale. 1234.5678 at 2 places
-    ''' gives "1234.57", and 2.5 at 0 places gives "2".
+    ''' Every number written to the screen passes through here (DXF coordinates use DxfCstr).
+    ''' It is rounded to Form1.DecimalPlaces with midpoints going to even, and formatted with the
+    ''' invariant culture so the decimal separator is always a dot whatever the Windows locale.
+    ''' 1234.5678 at 2 places gives "1234.57", and 2.5 at 0 places gives "2".
     ''' </summary>
     Public Function MyCstr(value1 As Double) As String
         Return Math.Round(value1, Form1.DecimalPlaces).ToString(System.Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
+    ''' DXF coordinates and sizes: as MyCstr, but rounded to the DXFDecimalPlaces that GenerateDXF
+    ''' chose for the export unit, so 1234 mm exported in m keeps 1.234.
+    ''' </summary>
+    Public Function DxfCstr(value1 As Double) As String
+        Return Math.Round(value1, DXFDecimalPlaces).ToString(System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>
