@@ -585,6 +585,8 @@ Partial Public Class Form1
 
             ElseIf nselsets = -1 Then
                 rightpressed = False
+                x1 = transScrToRealX(LocalMousePosition.X)
+                y1 = transScrToRealy(LocalMousePosition.Y, 3)
                 Dim distance2 As Single = 1000000.0F
                 Dim index3, index4 As Integer
 
