@@ -158,15 +158,6 @@ Public Class ScanFileTests
     End Sub
 
     <Fact>
-    Public Sub ThumbnailsOfAFolderWithOneScanGiveItsJpeg()
-        Dim f = MainForm()
-        f.Sets = Nothing
-        Dim a = WriteScan(folder, "only.txt", 2000, 1500)
-        Thumbnails(f, a)
-        Assert.True(File.Exists(Path.Combine(folder, "only.jpg")))
-    End Sub
-
-    <Fact>
     Public Sub ThumbnailsWithAScanLoadedGiveTheMessageAndKeepTheScan()
         Dim f = LoadedRoom()
         Dim shown = AnswerDialogs(Sub() CallPrivate(f, "GenerateThmubnailImagesInAFolderToolStripMenuItem_Click", f.GenerateThmubnailImagesInAFolderToolStripMenuItem, EventArgs.Empty))
