@@ -37,7 +37,7 @@ Public Class DXFSettings
             unit}
 
         Try
-            Directory.CreateDirectory(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "ralleRioEditor"))
+            Directory.CreateDirectory(Path.GetDirectoryName(SettingsFilePath()))
             File.WriteAllLines(SettingsFilePath(), lines)
         Catch ex As Exception
             MsgBox(ex.Message)
