@@ -43,19 +43,15 @@ Public Module FormFixture
     End Function
 
     ''' <summary>
-    ''' Runs action while a timer answers every message box or dialog it opens with answer, and
-    ''' returns the texts those boxes showed.
+    ''' Runs action while a timer hands every modal window it opens, other than the main one, to
+    ''' answer, which closes it.
     ''' </summary>
-    Public Function AnswerDialogs(action As Action, Optional answer As DialogResult = DialogResult.OK) As List(Of String)
-        Dim shown As New List(Of String)
+    Public Sub WhileAnswering(action As Action, answer As Action(Of Form))
         Dim main = MainForm()
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If frm IsNot main AndAlso frm.Modal Then
-                                       shown.Add(String.Join(" ", frm.Controls.Cast(Of Control).Select(Function(c) c.Text)) & " " & frm.Text)
-                                       frm.DialogResult = answer
-                                   End If
+                                   If frm IsNot main AndAlso frm.Modal Then answer(frm)
                                Next
                            End Sub
         t.Start()
@@ -66,7 +62,23 @@ Public Module FormFixture
             t.Dispose()
         End Try
         Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Runs action while every message box or dialog it opens is answered with answer, and
+    ''' returns the texts those boxes showed.
+    ''' </summary>
+    Public Function AnswerDialogs(action As Action, Optional answer As DialogResult = DialogResult.OK) As List(Of String)
+        Dim shown As New List(Of String)
+        WhileAnswering(action, Sub(frm)
+                                   shown.Add(DialogText(frm))
+                                   frm.DialogResult = answer
+                               End Sub)
         Return shown
+    End Function
+
+    Public Function DialogText(frm As Form) As String
+        Return String.Join(" ", frm.Controls.Cast(Of Control).Select(Function(c) c.Text)) & " " & frm.Text
     End Function
 
 End Module

@@ -52,11 +52,7 @@ Public Class ScanFileTests
     ''' </summary>
     Private Shared Function PickFile(fileName As String, action As Action) As List(Of String)
         Dim shown As New List(Of String)
-        Dim main = MainForm()
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If frm Is main OrElse Not frm.Modal Then Continue For
+        WhileAnswering(action, Sub(frm)
                                    Dim all = Descendants(frm)
                                    Dim open = all.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Open")
                                    Dim label = all.OfType(Of Label).FirstOrDefault(Function(l) l.Text = "File name:")
@@ -65,19 +61,10 @@ Public Class ScanFileTests
                                        nameBox.Text = fileName
                                        open.PerformClick()
                                    Else
-                                       shown.Add(String.Join(" ", frm.Controls.Cast(Of Control).Select(Function(c) c.Text)) & " " & frm.Text)
+                                       shown.Add(DialogText(frm))
                                        frm.DialogResult = DialogResult.OK
                                    End If
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            action()
-        Finally
-            t.Stop()
-            t.Dispose()
-        End Try
-        Application.DoEvents()
+                               End Sub)
         Return shown
     End Function
 

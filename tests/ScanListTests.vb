@@ -47,23 +47,12 @@ Public Class ScanListTests
     ''' Runs action while a timer gives the first RenameForm it opens the name newName and OK.
     ''' </summary>
     Private Shared Sub AnswerRename(action As Action, newName As String)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each frm In Application.OpenForms.OfType(Of _ralleRio.RenameForm).ToList()
-                                   If frm.Modal Then
-                                       frm.TextBox1.Text = newName
-                                       frm.DialogResult = DialogResult.OK
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            action()
-        Finally
-            t.Stop()
-            t.Dispose()
-        End Try
-        Application.DoEvents()
+        WhileAnswering(action, Sub(frm)
+                                   Dim rename = TryCast(frm, _ralleRio.RenameForm)
+                                   If rename Is Nothing Then Exit Sub
+                                   rename.TextBox1.Text = newName
+                                   rename.DialogResult = DialogResult.OK
+                               End Sub)
     End Sub
 
     <Fact>
