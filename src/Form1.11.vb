@@ -243,7 +243,7 @@ Partial Public Class Form1
 
     Public Sub CropDrawingToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CropDrawingToolStripMenuItem.Click
         ' Cropping needs at least one loaded set besides index 0.
-        If Sets.GetUpperBound(0) > 0 Then
+        If myub(Sets) > 0 Then
             ' The crop area is then chosen by mouse, and a later space key press completes it.
             ActionStage = CropArea
             SaveForUndo(True)
@@ -387,6 +387,7 @@ Partial Public Class Form1
         End Select
 
         LabelUnits.Text = My.Resources.Units & " " & UnitsUsed
+        Label8.Text = UnitsUsed
         Dim newtr As Single
         ' The smallest factor is 0.001 (m), so this threshold only skips the unset factor of 0 and
         ' never a real unit.

@@ -139,12 +139,12 @@ Partial Public Class Form1
             End If
 
         Next
-        If k = Sets.Length Then
+        If k = Sets.GetUpperBound(0) Then
             MsgBox(My.Resources.YouNeedToLeaveAtLeast2PointsActionCancelledDeselectSomePointsShiftKeyRightMouseButtonAndTryDeletingAgain)
         Else
-            ReDim Sets(Buf.GetUpperBound(0))
+            ReDim Sets(Buf.GetUpperBound(0) - k)
 
-            For i As Integer = 1 To Buf.GetUpperBound(0)
+            For i As Integer = 1 To Buf.GetUpperBound(0) - k
                 Sets(i) = Buf(i).Clone
             Next
 
@@ -262,11 +262,11 @@ Partial Public Class Form1
                             Buf(i - k) = TraceLinesLSPoints(Buf(i - k), Buf(i - k).pc)
                         End If
                     Next
-                    If k = Sets.Length Then
+                    If k = Sets.GetUpperBound(0) Then
                         MsgBox(My.Resources.YouNeedToLeaveAtLeast2PointsActionCancelledDeselectSomePointsShiftKeyRightMouseButtonAndTryDeletingAgain)
                     Else
-                        ReDim Sets(Buf.GetUpperBound(0))
-                        For i As Integer = 1 To Buf.GetUpperBound(0)
+                        ReDim Sets(Buf.GetUpperBound(0) - k)
+                        For i As Integer = 1 To Buf.GetUpperBound(0) - k
                             Sets(i) = Buf(i).Clone
                         Next
                         BuildData(True)

@@ -581,10 +581,10 @@ Partial Public Class Form1
         For a = 1 To Sets.GetUpperBound(0)
             If Not IsNothing(Sets(a).pc) Then
                 x1 = zoomfactor * Sets(a).pc(0).X + ax
-                y1 = PictureBox1.Height - zoomfactor * Sets(a).pc(0).Y - ay
+                y1 = hei - zoomfactor * Sets(a).pc(0).Y - ay
                 For i = 0 To Sets(a).pc.GetUpperBound(0)
                     x2 = zoomfactor * Sets(a).pc(i).X + ax
-                    y2 = PictureBox1.Height - zoomfactor * Sets(a).pc(i).Y - ay
+                    y2 = hei - zoomfactor * Sets(a).pc(i).Y - ay
                     If Not Sets(a).pc(i).endofline Then g.DrawLine(pblack, x1, y1, x2, y2)
                     x1 = x2
                     y1 = y2
@@ -596,10 +596,10 @@ Partial Public Class Form1
         For a = 1 To Sets.GetUpperBound(0)
             If Not IsNothing(Sets(a).pr) Then
                 x1 = zoomfactor * Sets(a).pr(0).X + ax
-                y1 = PictureBox1.Height - zoomfactor * Sets(a).pr(0).Y - ay
+                y1 = hei - zoomfactor * Sets(a).pr(0).Y - ay
                 For i = 1 To Sets(a).pr.GetUpperBound(0)
                     x2 = zoomfactor * Sets(a).pr(i).X + ax
-                    y2 = PictureBox1.Height - zoomfactor * Sets(a).pr(i).Y - ay
+                    y2 = hei - zoomfactor * Sets(a).pr(i).Y - ay
                     If Not Sets(a).pr(i).endofline Then g.DrawLine(pRed, x1, y1, x2, y2)
                     x1 = x2
                     y1 = y2

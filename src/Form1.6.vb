@@ -88,6 +88,7 @@ Partial Public Class Form1
             End If
             ' Leaves no scan loaded, which the check at the top needs before this can run again.
             Sets = Nothing '21Sep21
+            ResetChecklistboxShowHide()
         Else
             MsgBox(My.Resources.RestartrallerioAppAndRunThisFunctionBeforeLoadingAFile)
         End If

@@ -258,6 +258,35 @@ Public Class DrawingCommandTests
     End Sub
 
     <Fact>
+    Public Sub DeletingEveryPointIsRefusedAndDeletingAllOfOneScanDropsIt()
+        Dim f = Room()
+        Dim selectAll = Sub(scans As Integer())
+                            For Each i In scans
+                                For j = 0 To f.Sets(i).pr.GetUpperBound(0)
+                                    f.Sets(i).pr(j).selected = True
+                                    f.Sets(i).pc(j).selected = True
+                                Next
+                            Next
+                        End Sub
+        Dim before = PointCount(f)
+        f.PictureBox1.Focus()
+
+        selectAll({1, 2})
+        Dim shown = AnswerDialogs(Sub() CallPrivate(f, "Form1_KeyDown", f, New KeyEventArgs(Keys.Delete)), DialogResult.Yes)
+        Assert.Equal(2, shown.Count)
+        Assert.Contains(_ralleRio.My.Resources.YouNeedToLeaveAtLeast2PointsActionCancelledDeselectSomePointsShiftKeyRightMouseButtonAndTryDeletingAgain, shown(1))
+        Assert.Equal(before, PointCount(f))
+
+        f.HandleEscapeFromAnywhere()
+        Dim kept = f.Sets(2).name
+        selectAll({1})
+        AnswerDialogs(Sub() CallPrivate(f, "Form1_KeyDown", f, New KeyEventArgs(Keys.Delete)), DialogResult.Yes)
+        Assert.Equal(1, f.Sets.GetUpperBound(0))
+        Assert.Equal(kept, f.Sets(1).name)
+        Assert.Equal({kept}, f.ListView1.Items.Cast(Of ListViewItem).Select(Function(it) it.Text).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub CropVisibleAtHalfTheRoomDeletesThePointsOutsideAndUndoBringsThemBack()
         Dim f = Room()
         Dim before = PointCount(f)

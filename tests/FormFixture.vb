@@ -77,8 +77,13 @@ Public Module FormFixture
         Return shown
     End Function
 
+    ''' <summary>
+    ''' The texts of a dialog's controls and title, and the message of a Mono message box, which
+    ''' draws it rather than putting it in a control.
+    ''' </summary>
     Public Function DialogText(frm As Form) As String
-        Return String.Join(" ", frm.Controls.Cast(Of Control).Select(Function(c) c.Text)) & " " & frm.Text
+        Dim message = frm.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Return String.Join(" ", frm.Controls.Cast(Of Control).Select(Function(c) c.Text)) & " " & frm.Text & " " & message?.GetValue(frm)
     End Function
 
 End Module

@@ -141,7 +141,14 @@ Public Class ScanFileTests
         Using img = Drawing.Image.FromFile(Path.Combine(folder, "a.jpg"))
             Assert.Equal(1000, img.Width)
         End Using
+        ' The tall room fills the height: lines lie near both the top and the bottom margin.
+        Using img As New Drawing.Bitmap(Path.Combine(folder, "b.jpg"))
+            Dim inked = Function(y0 As Integer) Enumerable.Range(y0, 15).Any(Function(y) Enumerable.Range(0, 1000).Any(Function(x) img.GetPixel(x, y).GetBrightness() < 0.6))
+            Assert.True(inked(0), "top")
+            Assert.True(inked(985), "bottom")
+        End Using
         Assert.Null(f.Sets)
+        Assert.Equal(0, f.ListView1.Items.Count)
     End Sub
 
     <Fact>

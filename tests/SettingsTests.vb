@@ -52,6 +52,7 @@ Public Class SettingsTests
                 CallPrivate(f, it.Item1, f, EventArgs.Empty)
 
                 Assert.Equal(_ralleRio.My.Resources.Units & " " & it.Item2, f.LabelUnits.Text)
+                Assert.Equal(it.Item2, f.Label8.Text)
                 Assert.Equal(CDbl(it.Item3), CDbl(f.TraceLinesMaxDistNUP.Value), 3)
                 Assert.Equal(15.0, CDbl(f.TraceMaxDist), 2)
                 Assert.Equal(it.Item4, f.ManualDimensions(0).text)
