@@ -157,6 +157,24 @@ Public Class DrawingCommandTests
     End Sub
 
     <Fact>
+    Public Sub CtrlArrowKeysMoveTheSelectedScanInMoveAndTurnItAfterTheRotateBasePoint()
+        Dim f = Room()
+        SelectScans(f, 1)
+        Dim mvx = f.Sets(1).mvx
+        f.MoveToolStripMenuItem_Click(Nothing, EventArgs.Empty)
+        ' The pointer entering the drawing focuses it (PictureBox1_MouseEnter).
+        f.PictureBox1.Focus()
+        PressKeys(f, "ctrl+Left ctrl+Left ctrl+Left")
+        Assert.Equal(mvx + 3, f.Sets(1).mvx, 0.01)
+
+        Dim th = f.Sets(1).th
+        f.RotateToolStripMenuItem_Click(Nothing, EventArgs.Empty)
+        ClickAt(f, f.Sets(2).pc(100))
+        PressKeys(f, "ctrl+Right ctrl+Right")
+        Assert.Equal(th + 0.6, f.Sets(1).th, 0.01)
+    End Sub
+
+    <Fact>
     Public Sub AlignOfACopyOntoItsScanBringsItsOffsetBack()
         Dim f = RoomScanAndMovedCopy()
         Assert.Equal(500.0, f.Sets(1).mvx, 0.0)

@@ -43,6 +43,21 @@ Public Module FormFixture
     End Function
 
     ''' <summary>
+    ''' Presses keys on the X display with xdotool, as a user types them, and runs a message loop
+    ''' until they are handled: Application.DoEvents skips the key preprocessing (ProcessDialogKey)
+    ''' under Mono.
+    ''' </summary>
+    Public Sub PressKeys(f As Form, keys As String)
+        Dim p = Process.Start(New ProcessStartInfo("xdotool", "windowfocus " & f.Handle.ToInt64() & " key --delay 30 " & keys) With {.UseShellExecute = False})
+        Dim untilHandled As New ApplicationContext
+        Dim t As New Timer With {.Interval = 300}
+        AddHandler t.Tick, Sub() If p.HasExited Then untilHandled.ExitThread()
+        t.Start()
+        Application.Run(untilHandled)
+        t.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' Runs action while a timer hands every modal window it opens, other than the main one, to
     ''' answer, which closes it.
     ''' </summary>

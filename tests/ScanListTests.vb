@@ -82,7 +82,7 @@ Public Class ScanListTests
             Assert.Equal(1, f.ListView1.SelectedItems.Count)
             Assert.True(f.ContextMenuStrip2.Visible)
         Finally
-            f.ContextMenuStrip2.Close()
+            PressKeys(f, "Escape")
         End Try
     End Sub
 
