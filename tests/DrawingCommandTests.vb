@@ -54,19 +54,10 @@ Public Class DrawingCommandTests
     End Sub
 
     ''' <summary>
-    ''' The room's first scan (the one at 0,0,0) twice: first as a copy placed at 500,300 and
-    ''' turned 10 degrees (Sets(1)), then as itself (Sets(2)).
+    ''' The room's first scan with a copy placed at 500,300 and turned 10 degrees (Sets(1)).
     ''' </summary>
     Private Shared Function RoomScanAndMovedCopy() As Form1
-        Dim lines = File.ReadAllLines(ExampleRoom)
-        Dim scan = lines.Skip(1).TakeWhile(Function(l) Not l.StartsWith("NEW SCAN")).ToList()
-        Dim name = Path.Combine(Path.GetTempPath(), "wt6copy" & Guid.NewGuid().ToString("N") & ".txt")
-        IO.File.WriteAllLines(name, {lines(0)}.Concat(scan).Concat({"NEW SCAN=500,300,10"}).Concat(scan))
-        Dim f = MainForm()
-        OpenScan(f, name)
-        f.HandleEscapeFromAnywhere()
-        IO.File.Delete(name)
-        Return f
+        Return RoomScanAndCopy("500,300,10")
     End Function
 
     Private Shared Sub Wait(ms As Integer)

@@ -43,6 +43,22 @@ Public Module FormFixture
     End Function
 
     ''' <summary>
+    ''' The room's first scan (the one at 0,0,0) twice, nothing selected: first as a copy placed by
+    ''' placement, "x,y,th" of a NEW SCAN line (Sets(1)), then as itself (Sets(2)).
+    ''' </summary>
+    Public Function RoomScanAndCopy(placement As String) As _ralleRio.Form1
+        Dim lines = File.ReadAllLines(ExampleRoom)
+        Dim scan = lines.Skip(1).TakeWhile(Function(l) Not l.StartsWith("NEW SCAN")).ToList()
+        Dim name = Path.Combine(Path.GetTempPath(), "copy" & Guid.NewGuid().ToString("N") & ".txt")
+        File.WriteAllLines(name, {lines(0)}.Concat(scan).Concat({"NEW SCAN=" & placement}).Concat(scan))
+        Dim f = MainForm()
+        OpenScan(f, name)
+        f.HandleEscapeFromAnywhere()
+        File.Delete(name)
+        Return f
+    End Function
+
+    ''' <summary>
     ''' Presses keys on the X display with xdotool, as a user types them, and runs a message loop
     ''' until they are handled: Application.DoEvents skips the key preprocessing (ProcessDialogKey)
     ''' under Mono.

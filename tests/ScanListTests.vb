@@ -199,15 +199,7 @@ Public Class ScanListTests
 
     <Fact>
     Public Sub AnalyzeGivesTheSecondScanAsManyProjectionsAsMidpointsAndReportsItsTurn()
-        ' The room's first scan twice, the first copy turned 1.5 degrees.
-        Dim lines = File.ReadAllLines(ExampleRoom)
-        Dim scan = lines.Skip(1).TakeWhile(Function(l) Not l.StartsWith("NEW SCAN")).ToList()
-        Dim name = Path.Combine(Path.GetTempPath(), "turned" & Guid.NewGuid().ToString("N") & ".txt")
-        File.WriteAllLines(name, {lines(0)}.Concat(scan).Concat({"NEW SCAN=0,0,1.5"}).Concat(scan))
-        Dim f = MainForm()
-        OpenScan(f, name)
-        File.Delete(name)
-        f.HandleEscapeFromAnywhere()
+        Dim f = RoomScanAndCopy("0,0,1.5")
         Dim shown = AnswerDialogs(Sub() CallPrivate(f, "BTN_Analyze_Click", f.BTN_Analyze, EventArgs.Empty))
         Assert.Single(shown)
         Dim turn = System.Text.RegularExpressions.Regex.Match(shown(0), System.Text.RegularExpressions.Regex.Escape(f.Sets(2).name) & ": (-?[0-9.]+)°").Groups(1).Value
