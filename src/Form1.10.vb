@@ -700,6 +700,10 @@ Partial Public Class Form1
 
     End Sub
 
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
+
+    End Sub
+
     ''' <summary>
     ''' Same search as GetSelectedPointFromSelectedSets, but over all sets from index 1, hidden ones
     ''' included.
