@@ -62,8 +62,8 @@ Partial Public Class Form1
 
         CBOX_LongShot.Checked = forms.ignorelongCheck
         CBOX_IgnoreLowSignal.Checked = forms.ignorelowSignal
-        ' This runs last. The values above are still in the current unit, and changeUnits rescales
-        ' them into the saved unit.
+        ' This runs last. Callers switch to the saved unit first, so the values above, already in
+        ' that unit, are not rescaled here.
         changeUnits(forms.Units)
     End Sub
 
@@ -199,6 +199,7 @@ Partial Public Class Form1
             Sets(index + 1).name = newname
             ListView1.Items(index).Text = newname
         End If
+        frmRename.Dispose()
     End Sub
 
     Private Sub RenameToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles RenameToolStripMenuItem1.Click
@@ -220,16 +221,19 @@ Partial Public Class Form1
             Sets(index + 1).name = newname
             ListView1.Items(index).Text = newname
         End If
+        frmRename.Dispose()
     End Sub
 
     Private Sub ColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ColorToolStripMenuItem.Click
         Dim f As New ScanColorForm
         f.ShowDialog()
+        f.Dispose()
     End Sub
 
     Private Sub ColorsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ColorsToolStripMenuItem.Click
         Dim f As New ScanColorForm
         f.ShowDialog()
+        f.Dispose()
     End Sub
 
     Public Function isSelected(iset As Integer) As Boolean
@@ -491,7 +495,7 @@ Partial Public Class Form1
 
         Next
 
-        AverDistanceFromLine = AverDistanceFromLine / (tlin.last - tlin.first)
+        AverDistanceFromLine = AverDistanceFromLine / (tlin.last - tlin.first + 1)
 
     End Function
 

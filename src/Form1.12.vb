@@ -122,6 +122,7 @@ Partial Public Class Form1
             c.last = last
             c.PindexMaxDev = PindexMaxDev
             c.inset = inset
+            c.FIntersWithNext = FIntersWithNext
 
             Return c
         End Function
@@ -318,7 +319,7 @@ Partial Public Class Form1
             Clone.l1 = l1.Clone
             Clone.l2 = l2.Clone
             Clone.text = text
-            Clone.arrow = arrow
+            ReDim Clone.arrow(arrow.GetUpperBound(0))
             For i = 0 To arrow.GetUpperBound(0)
                 Clone.arrow(i) = arrow(i).Clone
             Next
@@ -479,6 +480,8 @@ Partial Public Class Form1
                     Clone.notes(I) = notes(I).Clone
                 Next
             End If
+            If Not IsNothing(pointsForStatsA) Then Clone.pointsForStatsA = pointsForStatsA.Clone
+            If Not IsNothing(pointsForStatsB) Then Clone.pointsForStatsB = pointsForStatsB.Clone
             ' Scalars are copied by value and strings by reference to immutable text, so later
             ' changes to the clone do not reach the original.
             Clone.colorPoints = colorPoints

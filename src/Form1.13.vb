@@ -36,6 +36,21 @@ Partial Public Class Form1
 
     End Structure
 
+    ''' <summary>
+    ''' Lets the settings and project files name only this program's own types, so a file that was
+    ''' replaced can't make BinaryFormatter build any other class.
+    ''' </summary>
+    Public Class OwnTypesBinder
+        Inherits Runtime.Serialization.SerializationBinder
+        Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+            Dim t = Type.GetType(typeName & ", " & assemblyName)
+            If t Is Nothing OrElse t.Assembly IsNot GetType(Form1).Assembly Then
+                Throw New Runtime.Serialization.SerializationException("Not a type of this program: " & typeName)
+            End If
+            Return t
+        End Function
+    End Class
+
     ' Holds a pair of beginning and end line
     Public Structure LinePair
         Public L1 As Integer

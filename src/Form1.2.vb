@@ -134,8 +134,8 @@ Partial Public Class Form1
                     ReDim Preserve Buf(i - k).R(indseg)
                     ReDim Preserve Buf(i - k).pr(indseg)
                     ReDim Preserve Buf(i - k).pc(indseg)
+                    Buf(i - k) = TraceLinesLSPoints(Buf(i - k), Buf(i - k).pc)
                 End If
-                Buf(i - k) = TraceLinesLSPoints(Buf(i - k), Buf(i - k).pc)
             End If
 
         Next
@@ -258,8 +258,8 @@ Partial Public Class Form1
                                 ReDim Preserve Buf(i - k).R(indseg)
                                 ReDim Preserve Buf(i - k).pr(indseg)
                                 ReDim Preserve Buf(i - k).pc(indseg)
+                                Buf(i - k) = TraceLinesLSPoints(Buf(i - k), Buf(i - k).pc)
                             End If
-                            Buf(i - k) = TraceLinesLSPoints(Buf(i - k), Buf(i - k).pc)
                         End If
                     Next
                     If k = Sets.GetUpperBound(0) Then
@@ -455,19 +455,23 @@ Partial Public Class Form1
         If My.Computer.FileSystem.FileExists(settingsPath) _
                    AndAlso New FileInfo(settingsPath).Length > 0 Then
 
-            ' Open the file stream and create a BinaryFormatter instance
-            Using fs = New System.IO.FileStream(settingsPath, IO.FileMode.Open)
-                Dim formatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
-                ' Deserialize the AppSettings instance from the file stream
-                Dim settings = DirectCast(formatter.Deserialize(fs), Form1.AppSettings)
-                settings.succesfulRead = True
-                InitialSettings = settings
-                If InitialSettings.languageSelected = Nothing Then
-                    InitialSettings.languageSelected = "en-US"
-                End If
-            End Using
-
-        Else
+            ' Open the file stream and create a BinaryFormatter instance. A file that can't be read
+            ' leaves succesfulRead False, so the defaults below are used.
+            Try
+                Using fs = New System.IO.FileStream(settingsPath, IO.FileMode.Open)
+                    Dim formatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter() With {.Binder = New OwnTypesBinder}
+                    ' Deserialize the AppSettings instance from the file stream
+                    Dim settings = DirectCast(formatter.Deserialize(fs), Form1.AppSettings)
+                    settings.succesfulRead = True
+                    InitialSettings = settings
+                    If InitialSettings.languageSelected = Nothing Then
+                        InitialSettings.languageSelected = "en-US"
+                    End If
+                End Using
+            Catch ex As Exception
+            End Try
+        End If
+        If Not InitialSettings.succesfulRead Then
             Dim i As New AppSettings
             i.cor = True
             i.languageSelected = "en-US"

@@ -178,6 +178,7 @@ Partial Public Class Form1
                             x1 = x2
                             y1 = y2
                         Next i
+                        If Not isSelected(a) Then pn.Dispose()
                     End If
                 End If
             Next a
@@ -221,6 +222,7 @@ Partial Public Class Form1
                             x1 = x2
                             y1 = y2
                         Next i
+                        If Not isSelected(a) Then pn.Dispose()
                     End If
                 End If
             Next a
@@ -299,6 +301,7 @@ Partial Public Class Form1
                                     If x1 >= 0 And x1 <= PictureBox1.Width And y1 >= 0 And y1 <= PictureBox1.Height Then g.FillEllipse(Brushes.Orange, x1 - 4, y1 - 4, 8, 8)
                                 End If
                             Next i
+                            If Not isSelected(a) Then pn.Dispose()
                         End If
                     End If
                 Next a
@@ -322,7 +325,7 @@ Partial Public Class Form1
                                 y1 = transformY(_pp(i).Y, zoomfactor, ay)
 
                                 If Not _pp(i).selected Then
-                                    If x1 >= 0 And x1 <= PictureBox1.Width And y1 >= 0 And y1 <= PictureBox1.Height Then g.DrawEllipse(anthrPen, x1 - 3, y1 - 3, 6, 6)
+                                    If x1 >= 0 And x1 <= PictureBox1.Width And y1 >= 0 And y1 <= PictureBox1.Height Then g.DrawEllipse(pn, x1 - 3, y1 - 3, 6, 6)
                                 Else
                                     If x1 >= 0 And x1 <= PictureBox1.Width And y1 >= 0 And y1 <= PictureBox1.Height Then g.FillEllipse(Brushes.Orange, x1 - 4, y1 - 4, 8, 8)
                                 End If
@@ -542,7 +545,10 @@ Partial Public Class Form1
         End If
 
         'end of process
+        g.Dispose()
+        Dim oldImage = PictureBox1.Image
         PictureBox1.Image = bm
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     End Sub
 
@@ -606,6 +612,9 @@ Partial Public Class Form1
                 Next i
             End If
         Next a
+        g.Dispose()
+        pblack.Dispose()
+        pRed.Dispose()
     End Sub
 
     Private Sub PictureBox1_MouseEnter(sender As Object, e As EventArgs) Handles PictureBox1.MouseEnter

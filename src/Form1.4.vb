@@ -200,14 +200,16 @@ Partial Public Class Form1
                     highlightedset = c
                 Else
                     highlightedPoint = -1
-                    c = -1
+                    highlightedset = -1
                 End If
                 ' Index 0 never shows properties, and the pc search starts at 1.
                 If highlightedPoint > 0 And highlightedset > 0 Then
                     If Sets(highlightedset).visible Then
+                        ' The point comes from the list that was searched above.
+                        Dim hp As MyPoint = If(CheckBox1.Checked And Not CheckBox2.Checked, Sets(highlightedset).pr(highlightedPoint), Sets(highlightedset).pc(highlightedPoint))
                         Dim st As String = My.Resources.PointProperties & vbCrLf
                         st = st & "Scan=" & highlightedset & ":No=" & highlightedPoint & vbCrLf
-                        st = st & "X=" & Sets(highlightedset).pc(highlightedPoint).X & vbCrLf & "Y=" & Sets(highlightedset).pc(highlightedPoint).Y & vbCrLf & My.Resources.Signal & Sets(highlightedset).pc(highlightedPoint).Signal & vbCrLf
+                        st = st & "X=" & hp.X & vbCrLf & "Y=" & hp.Y & vbCrLf & My.Resources.Signal & hp.Signal & vbCrLf
                         TextBoxProperties.Text = st
                     End If
                     If changed Then DrawPicture(Nothing, 0, 0)

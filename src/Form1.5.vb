@@ -245,7 +245,7 @@ Partial Public Class Form1
                             ' is left selected afterwards. mindex records whether it came from pc
                             ' (1) or trpc (2).
                             For j = 0 To nselsets
-                                For i = 1 To Sets(SelectedSet(j)).pc.GetUpperBound(0)
+                                For i = 0 To Sets(SelectedSet(j)).pc.GetUpperBound(0)
                                     pointDist = Distance(x1, y1, Sets(SelectedSet(j)).pc(i).X, Sets(SelectedSet(j)).pc(i).Y)
                                     Sets(SelectedSet(j)).pc(i).selected = False
                                     If pointDist < mindist Then mindist = pointDist : m = i : mindex = 1 : mset = SelectedSet(j)
@@ -255,7 +255,7 @@ Partial Public Class Form1
 
                         If CheckBox5.Checked = True Then
                             For j = 0 To nselsets
-                                For i = 1 To Sets(SelectedSet(j)).trpc.GetUpperBound(0)
+                                For i = 0 To Sets(SelectedSet(j)).trpc.GetUpperBound(0)
                                     pointDist = Distance(x1, y1, Sets(SelectedSet(j)).trpc(i).X, Sets(SelectedSet(j)).trpc(i).Y)
                                     Sets(SelectedSet(j)).trpc(i).selected = False
                                     If pointDist < mindist Then mindist = pointDist : m = i : mindex = 2 : mset = SelectedSet(j)
@@ -616,6 +616,7 @@ Partial Public Class Form1
                 ' distance2 is not reset here, so a pc point is taken only if it is closer than
                 ' the best pr point found above.
                 If CheckBox2.Checked Then
+                    Dim pcCloser As Boolean = False
 
                     For i = 1 To Sets.GetUpperBound(0)
 
@@ -625,11 +626,11 @@ Partial Public Class Form1
                             pointDist = (x1 - Sets(i).pc(j).X) ^ 2 + (y1 - Sets(i).pc(j).Y) ^ 2
 
 
-                            If distance2 > pointDist Then distance2 = pointDist : index3 = j : index4 = i
+                            If distance2 > pointDist Then distance2 = pointDist : index3 = j : index4 = i : pcCloser = True
                         Next
                     Next
 
-                    If distance2 < 900 Then
+                    If pcCloser And distance2 < 900 Then
                         If My.Computer.Keyboard.ShiftKeyDown Then
                             Sets(index4).pc(index3).selected = False
                             DrawPicture(Nothing, 0, 0)

@@ -34,7 +34,7 @@ Partial Public Class Form1
                     Dim files1() As String = System.IO.Directory.GetFiles(folder1, "*.txt")
                     If files1.Length > 0 Then
                         CancelPressed = False
-                        Progress.Label1.Text = My.Resources.Found & files1.GetUpperBound(0) & " txt files"
+                        Progress.Label1.Text = My.Resources.Found & files1.Length & " txt files"
                         Progress.Label2.Text = My.Resources.GeneratingImages
                         ' The maximum is the last file index, so Value = b stays in range and
                         ' reaches the maximum on the last file.
@@ -52,6 +52,7 @@ Partial Public Class Form1
                                 toPass = System.IO.File.ReadAllLines(files1(b))
                                 fs.Close()
                             Catch ex As Exception
+                                ReDim toPass(0)
                             End Try
 
                             ' Only files with more than one line whose first line contains "2d
@@ -80,6 +81,8 @@ Partial Public Class Form1
 
                         Next
                         Progress.Close()
+                        bmp.Dispose()
+                        drawFont.Dispose()
                         MsgBox("Converted " & conv)
                     End If
                 Else
@@ -344,8 +347,8 @@ Partial Public Class Form1
             With setsLocal(ip)
                 index = -1
                 p = -1
-                ReDim Sets(ip).pr(1000) 'extending the array of points for better performance (resized in BuildData backward at the end)
-                ReDim Sets(ip).pc(1000) 'extending the array of points for better performance (resized in BuildData backward at the end)
+                ReDim setsLocal(ip).pr(1000) 'extending the array of points for better performance (resized in BuildData backward at the end)
+                ReDim setsLocal(ip).pc(1000) 'extending the array of points for better performance (resized in BuildData backward at the end)
                 For j = 0 To .R.GetUpperBound(0)
 
                     'Calculates the distance from the center of the rotating servo to every point or window scanned
@@ -389,19 +392,19 @@ Partial Public Class Form1
                         passFilterCorrect = False : passFilterNoCorrect = False
                     End If
 
-                    If Sets(ip).mvx <> 0 Or Sets(ip).mvy <> 0 Or Sets(ip).th <> 0 Then
+                    If setsLocal(ip).mvx <> 0 Or setsLocal(ip).mvy <> 0 Or setsLocal(ip).th <> 0 Then
                         Centrepoint.X = 0 : Centrepoint.Y = 0
-                        RotatedCorrectedPoint = RotatePoint(RealPoint, Centrepoint, Sets(ip).th)
+                        RotatedCorrectedPoint = RotatePoint(RealPoint, Centrepoint, setsLocal(ip).th)
 
-                        RotatedCorrectedPoint.X = RotatedCorrectedPoint.X + Sets(ip).mvx
-                        RotatedCorrectedPoint.Y = RotatedCorrectedPoint.Y + Sets(ip).mvy
+                        RotatedCorrectedPoint.X = RotatedCorrectedPoint.X + setsLocal(ip).mvx
+                        RotatedCorrectedPoint.Y = RotatedCorrectedPoint.Y + setsLocal(ip).mvy
 
                         Centrepoint.X = 0 : Centrepoint.Y = 0
-                        RotatedHexPoint = RotatePoint(HexPoint, Centrepoint, Sets(ip).th)
+                        RotatedHexPoint = RotatePoint(HexPoint, Centrepoint, setsLocal(ip).th)
 
                         'Translates of the distance covered by the robot since it started
-                        RotatedHexPoint.X = RotatedHexPoint.X + Sets(ip).mvx
-                        RotatedHexPoint.Y = RotatedHexPoint.Y + Sets(ip).mvy
+                        RotatedHexPoint.X = RotatedHexPoint.X + setsLocal(ip).mvx
+                        RotatedHexPoint.Y = RotatedHexPoint.Y + setsLocal(ip).mvy
                     Else
                         'Not translated points to initial xy start at 0,0
                         RotatedHexPoint = HexPoint.Clone
@@ -410,24 +413,24 @@ Partial Public Class Form1
 
                     If passFilterCorrect Then
                         index = index + 1
-                        Sets(ip).pc(index) = RotatedHexPoint.Clone 'gives the coordinates to the points array (for most plotting activity)
+                        setsLocal(ip).pc(index) = RotatedHexPoint.Clone 'gives the coordinates to the points array (for most plotting activity)
                     End If
                     If passFilterNoCorrect Then
                         p = p + 1
-                        Sets(ip).pr(p) = RotatedCorrectedPoint.Clone
+                        setsLocal(ip).pr(p) = RotatedCorrectedPoint.Clone
                     End If
 
-                    If index - 100 < Sets(ip).pc.GetUpperBound(0) Then ReDim Preserve Sets(ip).pc(index + 1000)
-                    If p - 100 < Sets(ip).pr.GetUpperBound(0) Then ReDim Preserve Sets(ip).pr(p + 1000) '4Aug21
+                    If index - 100 < setsLocal(ip).pc.GetUpperBound(0) Then ReDim Preserve setsLocal(ip).pc(index + 1000)
+                    If p - 100 < setsLocal(ip).pr.GetUpperBound(0) Then ReDim Preserve setsLocal(ip).pr(p + 1000) '4Aug21
                 Next
-                ReDim Preserve Sets(ip).pr(p) 'Size the array to effective points loaded (Ungly way, needs improvement)
-                ReDim Preserve Sets(ip).pc(index) 'Size the array to effective points loaded (Ungly way, needs improvement)
+                ReDim Preserve setsLocal(ip).pr(p) 'Size the array to effective points loaded (Ungly way, needs improvement)
+                ReDim Preserve setsLocal(ip).pc(index) 'Size the array to effective points loaded (Ungly way, needs improvement)
             End With
         Next
 
-        For cntr = 1 To Sets.GetUpperBound(0)
-            TransposePointsToCornerStart(Sets(cntr).pr)
-            TransposePointsToCornerStart(Sets(cntr).pc)
+        For cntr = 1 To setsLocal.GetUpperBound(0)
+            TransposePointsToCornerStart(setsLocal(cntr).pr)
+            TransposePointsToCornerStart(setsLocal(cntr).pc)
         Next
 
         ResetChecklistboxShowHide()

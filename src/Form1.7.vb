@@ -263,7 +263,7 @@ Partial Public Class Form1
             'Calculate the means
             n = q.GetUpperBound(0) + 1
 
-            Dim p(n - 1) As Point
+            Dim p(n - 1) As PointF
 
             Dim angle As Double
             ' Rotating so the first-to-last chord lies on the x axis keeps the sums away from
@@ -294,11 +294,12 @@ Partial Public Class Form1
                 'Calculate the slope (.a) and intercept (.b) of the line 
                 .a = ((n * sumXY) - (sumX) * sumY) / (n * sumXsquared - (sumX) * sumX)
                 .b = avey - .a * avex
-                ' The endpoints are the first and last points turned back to plan coordinates.
-                .x1 = p(0).X * Math.Cos(angle) - p(0).Y * Math.Sin(angle)
-                .y1 = p(0).X * Math.Sin(angle) + p(0).Y * Math.Cos(angle)
-                .x2 = p(n - 1).X * Math.Cos(angle) - p(n - 1).Y * Math.Sin(angle)
-                .y2 = p(n - 1).X * Math.Sin(angle) + p(n - 1).Y * Math.Cos(angle)
+                ' The endpoints are the first and last points projected onto the fitted line and
+                ' turned back to plan coordinates.
+                .x1 = p(0).X * Math.Cos(angle) - (.a * p(0).X + .b) * Math.Sin(angle)
+                .y1 = p(0).X * Math.Sin(angle) + (.a * p(0).X + .b) * Math.Cos(angle)
+                .x2 = p(n - 1).X * Math.Cos(angle) - (.a * p(n - 1).X + .b) * Math.Sin(angle)
+                .y2 = p(n - 1).X * Math.Sin(angle) + (.a * p(n - 1).X + .b) * Math.Cos(angle)
                 .a = (.y2 - .y1) / (.x2 - .x1)
                 .b = .y1 - .a * .x1
 
@@ -547,7 +548,7 @@ Partial Public Class Form1
                     ReDim rset(ws).pr(sf.GetUpperBound(0))
                     ReDim rset(ws).pc(sf.GetUpperBound(0))
 
-                    wr = 0
+                    wr = -1
                     wnotes = -1
                     spl = Split(sf(wuseful), "=")
                     spl1 = Split(spl(1), ",")

@@ -153,7 +153,7 @@ Partial Public Class Form1
     Public Sub TransposePointsToCornerStart(ByRef qoriginal() As MyPoint)
         Dim q() As MyPoint
         ' Work on a copy; qoriginal is overwritten only at the end.
-        q = qoriginal.Clone
+        q = qoriginal?.Clone
         If Not q Is Nothing Then
             If q.GetUpperBound(0) > 1 Then
 
@@ -205,8 +205,8 @@ Partial Public Class Form1
                     done = False
                     B_ = -1
                     ' Walks backward from the last point, q(B2), while the points still lie within
-                    ' TraceMaxDist of the first run.
-                    While Not done
+                    ' TraceMaxDist of the first run, and stops before it reaches that run's last point.
+                    While Not done And B2 + 1 + B_ > lastpoinofline
                         dd = GetDistanceOfpointFromMyLine(q(B2 + 1 + B_), Gline)
                         If dd < TraceMaxDist Then
                             B_ = B_ - 1
@@ -399,7 +399,7 @@ Partial Public Class Form1
         Dim Dimensions(0) As StDimension
         Dim Adim As StAngleDimension
         Dim Angledim(0) As StAngleDimension
-        Dim CenterPoint, ExpectedCenter As Drawing.Point
+        Dim CenterPoint, ExpectedCenter As Drawing.PointF
         Dim w, maxd, Da, dfl, dmaxl As Single
         Dim B, B_, B2, B2_ As Integer
         Dim A_, A, A2, c As Integer
@@ -465,8 +465,7 @@ Partial Public Class Form1
                         starla = MyAtan2Rads(q(Gline.first), q(Gline.last))
                         endangle = MyAtan2Rads(q(A + 1), q(A + 4))
 
-                        ' Drawing.Point holds integers, so each cosine and sine is rounded to -1,
-                        ' 0 or 1. The 0.68 test is met whenever the two rounded directions differ.
+                        ' The two unit directions lie 0.68 apart when they differ by about 40 degrees.
                         ExpectedCenter.X = Math.Cos(starla)
                         ExpectedCenter.Y = Math.Sin(starla)
                         CenterPoint.X = Math.Cos(endangle)
@@ -539,9 +538,9 @@ Partial Public Class Form1
             If lastpoinofline >= 1 Then
 
                 ' Nine passes, each moving at most one shared point per pair of lines. Pairs are
-                ' taken from Lines(1) and Lines(2) onwards.
+                ' taken from Lines(0) and Lines(1) onwards.
                 For c = 1 To 9
-                    A = 0
+                    A = -1
                     While A < lastpoinofline - 1
                         A = A + 1
                         B = Lines(A).first
@@ -569,6 +568,7 @@ Partial Public Class Form1
                                         Lines(ri) = Lines(ri + 1)
                                     Next
                                     lastpoinofline = lastpoinofline - 1
+                                    ReDim Preserve Lines(lastpoinofline)
                                 End If
                             Else
 
@@ -735,9 +735,8 @@ Partial Public Class Form1
                 ReDim Preserve TracedLinePoints(Li)
 
                 'reset min and max before we check if linepoint lies on a line or is spurious point
-                For A = 1 To B2
-                    ' Starting at -1000 makes the first distance always replace it. Lines(0) is
-                    ' not visited by this loop.
+                For A = 0 To B2
+                    ' Starting at -1000 makes the first distance always replace it.
                     With Lines(A)
                         .maxDeviation = -1000
                     End With
@@ -823,13 +822,13 @@ Partial Public Class Form1
 
             End If
         End If
-        ' When no line was found, TracedLinePoints is not rebuilt, so trpc receives the array left
-        ' by the previous call.
+        ' When no line was found, TracedLinePoints is not rebuilt, so trpc gets the points
+        ' themselves.
         TraceLinesLSPoints.pc = q
         TraceLinesLSPoints.mvx = 0.00!
         TraceLinesLSPoints.mvy = 0!
         TraceLinesLSPoints.angC = Angledim
-        TraceLinesLSPoints.trpc = TracedLinePoints
+        TraceLinesLSPoints.trpc = If(lastpoinofline > -1 And Not IsNothing(q), TracedLinePoints, q?.Clone)
         TraceLinesLSPoints.LinesC = Lines
         TraceLinesLSPoints.DimC = Dimensions
 

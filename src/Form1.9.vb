@@ -319,7 +319,7 @@ Partial Public Class Form1
                                     Dim DistmallonAllos As Single
 
                                     DistmallonAkro = Distance(pp(ll(lpUB).last - 1), pp(ll(lpUB).last))
-                                    DistmallonAllos = Distance(pp(ll(1).first), pp(ll(1).first + 1))
+                                    DistmallonAllos = Distance(pp(ll(0).first), pp(ll(0).first + 1))
                                     Dim Maxmallonaks As Single = Math.Max(DistmallonAkro, DistmallonAllos)
                                     ' Same guard as for interior corners, but with a factor of 3
                                     ' instead of 5.
@@ -339,7 +339,7 @@ Partial Public Class Form1
 
                             End If
 
-                            For q = 1 To ll.GetUpperBound(0)
+                            For q = 0 To ll.GetUpperBound(0)
                                 With ll(q)
                                     .maxDeviation = -1000
                                     For qq = .first To .last
@@ -537,15 +537,11 @@ Partial Public Class Form1
                                     Next
                                 End If
                                 ReDim Preserve trp(PNextIndex)
-                                ' Dimensions and angleDim are form fields reused by every set and
-                                ' both passes. They are allocated to 101 entries only on first
-                                ' use.
-                                If IsNothing(Dimensions) Then
-                                    ReDim Dimensions(100)
-                                End If
-                                If IsNothing(angleDim) Then
-                                    ReDim angleDim(100)
-                                End If
+                                ' Dimensions and angleDim are form fields. They get 101 new
+                                ' entries for every set and pass, so the arrays stored in a set
+                                ' are never written again.
+                                ReDim Dimensions(100)
+                                ReDim angleDim(100)
                                 Dim Dimm As Integer = Dimensions.GetUpperBound(0)
                                 Dim XD As Integer = angleDim.GetUpperBound(0)
                                 Dim LD As Integer = -1
@@ -778,8 +774,8 @@ Partial Public Class Form1
                     Next
                 Next
 
-                Dim bestRotation = ComputeOptimalRotationAngle(LinesToMerge, pairs, 3)
-                MsgBox("Βέλτιστη περιστροφή για set 3: " & bestRotation.ToString("0.000") & "°")
+                Dim bestRotation = ComputeOptimalRotationAngle(LinesToMerge, pairs, 2)
+                MsgBox("Βέλτιστη περιστροφή για set 2: " & bestRotation.ToString("0.000") & "°")
 
 
                 Dim rotationMidpoint As New MyPoint
@@ -821,8 +817,7 @@ Partial Public Class Form1
                     angleFix = Math.Atan2(l4.y2 - l4.y1, l4.x2 - l4.x1)
                 End If
 
-                sum0 += angleRot
-                sum1 += angleFix
+                sum1 += NormalizeAngleRad(angleFix - angleRot)
 
                 count += 1
             End If
@@ -831,10 +826,10 @@ Partial Public Class Form1
         ' No qualifying pair gives a rotation of 0.
         If count = 0 Then Return 0
 
-        ' The raw angles are averaged separately and then subtracted, normalised only once. Lines
-        ' are directed from (x1,y1) to (x2,y2), so a pair running opposite ways contributes about
-        ' ±π. Example: fixed 0.10 and rotating 0.05 give 0.05 rad, about 2.865°.
-        Dim rotationAngle = (sum1 - sum0) / count
+        ' Each pair's difference is normalised before the average. Lines are directed from (x1,y1)
+        ' to (x2,y2), so a pair running opposite ways contributes about ±π. Example: fixed 0.10
+        ' and rotating 0.05 give 0.05 rad, about 2.865°.
+        Dim rotationAngle = sum1 / count
 
         ' Normalize to [-π, π]
         If rotationAngle > Math.PI Then rotationAngle -= 2 * Math.PI

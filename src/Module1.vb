@@ -318,6 +318,8 @@ Module Module1
 
             End Select
         Next
+        pen2.Dispose()
+        pen3.Dispose()
 
     End Sub
 
@@ -4046,15 +4048,15 @@ Module Module1
 
     ''' <summary>
     ''' Circle whose centre is negated and scaled and whose radius is scaled but not negated. A
-    ''' colour of 0 writes no group 62, so the circle follows its layer's colour.
+    ''' colour of 256 writes no group 62, so the circle follows its layer's colour.
     ''' </summary>
-    Function DxfCreateCircle(x As Single, y As Single, r As Single, layername As String, Optional color As Integer = 0) As String
+    Function DxfCreateCircle(x As Single, y As Single, r As Single, layername As String, Optional color As Integer = 256) As String
         Dim s As String = ""
         s += "0" + Environment.NewLine
         s += "CIRCLE" + Environment.NewLine
         s += "8" + Environment.NewLine
         s += layername + Environment.NewLine
-        If color <> 0 Then
+        If color <> 256 Then
             s += "62" + Environment.NewLine
             s += color.ToString + Environment.NewLine
         End If
@@ -4579,14 +4581,14 @@ Module Module1
                 For jo = 0 To Form1.myub(setsL(k).notes)
                     ' Operation points, flagged by oppoint or by the text "OpPoint", get a circle
                     ' of radius 20. Text starting with "STICKER" colours it 3; any other text
-                    ' passes 0, which DxfCreateCircle leaves out, so the circle follows the layer
+                    ' passes 256, which DxfCreateCircle leaves out, so the circle follows the layer
                     ' colour. A text block is inserted only for texts that were given one above.
                     If setsL(k).notes(jo).oppoint Or setsL(k).notes(jo).t = "OpPoint" Then
                         Dim colind As Integer
                         If setsL(k).notes(jo).t.ToString.StartsWith("STICKER") Then
                             colind = 3
                         Else
-                            colind = 0
+                            colind = 256
                         End If
                         s += DxfCreateCircle(setsL(k).notes(jo).px, setsL(k).notes(jo).py, 20, "2DS_NOTES", colind)
                         numbersU = k * 100 + jo + 1
@@ -4595,7 +4597,7 @@ Module Module1
                             ' absolute coordinates.
                             s = s & DxfInsertBlock("*U" & Replace((k * 100 + jo + 1), " ", ""), 0, 0, "0")
                         End If
-                    Else
+                    ElseIf setsL(k).notes(jo).t <> "" Then
                         numbersU = k * 100 + jo + 1
                         s = s & DxfInsertBlock("*U" & Replace((k * 100 + jo + 1), " ", ""), 0, 0, "0")
                     End If

@@ -29,7 +29,7 @@ Public Class ScanColorForm
     Color.SkyBlue, ' SkyBlue
     Color.Orchid, ' Orchid
     Color.LightYellow, ' LightYellow
-    Color.YellowGreen, ' YellowGreen
+    Color.GreenYellow, ' GreenYellow
     Color.Peru, ' Peru
     Color.FromArgb(160, 160, 240), ' lighter rusty blue
     Color.FromArgb(200, 200, 255)} ' lighter slate blue}
@@ -123,8 +123,7 @@ Public Class ScanColorForm
         End Using
 
         ' Set text color and alignment for the column header
-        Using brush As New SolidBrush(Color.Black)
-            Dim sf As New StringFormat()
+        Using brush As New SolidBrush(Color.Black), sf As New StringFormat()
             sf.Alignment = StringAlignment.Near
             sf.LineAlignment = StringAlignment.Center
 
