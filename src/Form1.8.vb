@@ -250,7 +250,7 @@ Partial Public Class Form1
                 End If
             End If
         End If
-        qoriginal = q.Clone
+        qoriginal = q?.Clone
     End Sub
 
 

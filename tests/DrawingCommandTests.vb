@@ -258,12 +258,38 @@ Public Class DrawingCommandTests
 
         ClickAt(f, p.X, p.Y, MouseButtons.Right)
         Assert.True(f.Sets(2).pr(120).selected)
+        Assert.DoesNotContain(f.Sets(2).pc, Function(q) q.selected) ' no corrected point is nearer
         f.PictureBox1.Focus()
         Dim shown = AnswerDialogs(Sub() CallPrivate(f, "Form1_KeyDown", f, New KeyEventArgs(Keys.Delete)), DialogResult.Yes)
 
         Assert.Single(shown)
         Assert.Equal(before - 1, f.Sets(2).pr.Length)
         Assert.DoesNotContain(f.Sets(2).pr, Function(q) f.Distance(q, p) < 0.5)
+    End Sub
+
+    <Fact>
+    Public Sub HoveringWithOnlyRawShownGivesTheRawPointsPropertiesAndRedrawsIntoANewImage()
+        ' The room read with a roll of 10 degrees, so raw and corrected points differ.
+        Dim name = Path.Combine(Path.GetTempPath(), "roll" & Guid.NewGuid().ToString("N") & ".txt")
+        File.WriteAllLines(name, File.ReadAllLines(ExampleRoom).Select(Function(l, i) If(i = 0 OrElse l.StartsWith("N"), l, l.Replace(",0.0,D", ",10.0,D"))))
+        Dim f = MainForm()
+        OpenScan(f, name)
+        File.Delete(name)
+        f.HandleEscapeFromAnywhere()
+        Try
+            f.CheckBox2.Checked = False
+            Dim old = f.PictureBox1.Image
+            Dim p = f.Sets(2).pr(100)
+            Assert.True(f.Distance(p, f.Sets(2).pc(100)) > 10)
+            PointAt(f, p.X, p.Y)
+            f.DrawPicture(Nothing, 0, 0)
+
+            Assert.Contains("No=100" & vbCrLf & "X=" & p.X & vbCrLf & "Y=" & p.Y & vbCrLf, f.TextBoxProperties.Text)
+            Assert.Throws(Of ArgumentException)(Function() old.Width)
+        Finally
+            f.CheckBox2.Checked = True
+            LoadedRoom()
+        End Try
     End Sub
 
     <Fact>

@@ -76,6 +76,19 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
+    Public Sub CopiesOfADimensionAndALineStandAlone()
+        Dim dimension As _ralleRio.Form1.StDimension
+        _ralleRio.BuildDimensionFromPoints(dimension, 0, 0, 1500, 800)
+        Dim copy = dimension.Clone()
+        Dim x = dimension.arrow(0).X
+        copy.arrow(0).X = x + 100
+        Assert.Equal(x, dimension.arrow(0).X)
+
+        Dim line As New _ralleRio.Form1.MyLine With {.FIntersWithNext = True}
+        Assert.True(line.Clone().FIntersWithNext)
+    End Sub
+
+    <Fact>
     Public Sub UndoBringsTheOffsetBackAndRedoMovesAgain()
         Dim f = LoadedRoom()
         SelectSet(f, 1)
@@ -128,7 +141,20 @@ Public Class ProjectTests
                 Assert.Single(shown)
             End Using
             Assert.Equal(bytes, IO.File.ReadAllBytes(file))
+
+            ' With notes shown, a note without text is inserted as no block, since none is defined for it.
+            Dim blank = f.Sets(1).notes(0).Clone
+            blank.t = ""
+            f.Sets(1).notes = {f.Sets(1).notes(0), blank}
+            f.CheckBox8.Checked = True
+            f.ExportDXFToFile(file)
+            dxf = IO.File.ReadAllText(file)
+            Dim nl = Environment.NewLine
+            Dim inserted = Text.RegularExpressions.Regex.Matches(dxf, "INSERT" & nl & "8" & nl & "0" & nl & "6" & nl & "CONTINUOUS" & nl & "2" & nl & "(\*U[0-9]+)" & nl).Cast(Of Text.RegularExpressions.Match).Select(Function(m) m.Groups(1).Value).ToList()
+            Assert.Equal({"*U101"}, inserted)
+            Assert.Contains("BLOCK" & nl & "8" & nl & "2DS_NOTES" & nl & "2" & nl & "*U101" & nl, dxf)
         Finally
+            f.CheckBox8.Checked = False
             f.Sets(2).visible = True
             f.ResetChecklistboxShowHide()
             If IO.File.Exists(file) Then IO.File.Delete(file)

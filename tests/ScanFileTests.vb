@@ -196,6 +196,98 @@ Public Class ScanFileTests
     End Sub
 
     <Fact>
+    Public Sub ReadingsAfterANewScanLineFoldOntoTheirOwnFirstReading()
+        Dim room = File.ReadAllLines(WriteScan(folder, "one.txt", 2000, 1500))
+        ' The same readings again as a second scan that starts a turn and a quarter later.
+        Dim later = room.Skip(1).Select(Function(l) CStr(CLng(l.Split(","c)(0)) + 40000) & l.Substring(l.IndexOf(","c)))
+        Dim name = Path.Combine(folder, "two.txt")
+        File.WriteAllLines(name, room.Concat({"NEW SCAN=0,0,0"}).Concat(later))
+        Dim f = MainForm()
+        OpenScan(f, name)
+
+        Dim r = f.Sets(1).R
+        Assert.Equal(200, r.Length)
+        Assert.Equal(2500, r(0).Pos)
+        Assert.Equal(r.OrderBy(Function(x) x.Pos).Select(Function(x) x.Pos), r.Select(Function(x) x.Pos))
+    End Sub
+
+    <Fact>
+    Public Sub EveryTracedLineOfEachScanHasItsDeviationAndEachLengthItsOwnLine()
+        Dim big = File.ReadAllLines(WriteScan(folder, "noisy.txt", 2000, 1500, 4))
+        Dim small = File.ReadAllLines(WriteScan(folder, "small.txt", 900, 700, 4)).Skip(1)
+        Dim name = Path.Combine(folder, "both.txt")
+        File.WriteAllLines(name, big.Concat({"NEW SCAN=6000,0,0"}).Concat(small))
+        Dim f = MainForm()
+        OpenScan(f, name)
+        For i = 1 To 2
+            For Each lines In {f.Sets(i).LinesR, f.Sets(i).LinesC}
+                Assert.All(lines, Sub(l) Assert.True(l.maxDeviation > 0))
+            Next
+            For Each pass In {(f.Sets(i).LinesR, f.Sets(i).DimR), (f.Sets(i).LinesC, f.Sets(i).DimC)}
+                Dim lengths = pass.Item1.Select(Function(l) f.Distance(l.x1, l.y1, l.x2, l.y2)).ToList()
+                Assert.NotEmpty(pass.Item2)
+                Assert.All(pass.Item2, Sub(d) Assert.Contains(lengths, Function(len) Math.Abs(len - d.distance) < 0.5))
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub BuildDataLocalPlacesThePointsOfTheSetsItIsGiven()
+        Dim f = LoadedRoom()
+        Dim copy = f.Sets.Select(Function(x) x.Clone()).ToArray()
+        Dim globalMax = f.Sets(1).pc.Max(Function(p) p.X)
+        copy(1).mvx += 1000
+        f.BuildDataLocal(copy)
+        Assert.Equal(globalMax + 1000, copy(1).pc.Max(Function(p) p.X), 1)
+        Assert.Equal(globalMax, f.Sets(1).pc.Max(Function(p) p.X), 1)
+    End Sub
+
+    ''' <summary>
+    ''' n points from (x, y), 20 apart at the given heading in degrees.
+    ''' </summary>
+    Private Shared Function Run(x As Single, y As Single, degrees As Double, n As Integer) As _ralleRio.Form1.MyPoint()
+        Return Enumerable.Range(1, n).Select(Function(i) New _ralleRio.Form1.MyPoint With {
+            .X = CSng(x + 20 * i * Math.Cos(degrees * Math.PI / 180)), .Y = CSng(y + 20 * i * Math.Sin(degrees * Math.PI / 180))}).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub TracingPointsGivesOneLineOverASlightBendAndThePointsWhenNoLineFits()
+        Dim f = LoadedRoom()
+        Dim first = Run(0, 0, 29, 40)
+        Dim bent = first.Concat(Run(first(39).X, first(39).Y, 31, 40)).ToArray()
+        Dim traced = f.TraceLinesLSPoints(New _ralleRio.Form1.SetsOfData, bent)
+        Assert.Single(traced.LinesC)
+        Assert.True(traced.LinesC(0).maxDeviation > 0)
+
+        Dim two = Run(5000, 5000, 0, 2)
+        traced = f.TraceLinesLSPoints(New _ralleRio.Form1.SetsOfData, two)
+        Assert.Equal(two.Select(Function(p) p.X), traced.trpc.Select(Function(p) p.X))
+    End Sub
+
+    <Fact>
+    Public Sub TurningAListToItsCornerKeepsAStraightRunAndAnEmptyList()
+        Dim f = LoadedRoom()
+        Dim straight = Run(0, 0, 30, 20)
+        Dim turned = straight.ToArray()
+        f.TransposePointsToCornerStart(turned)
+        Assert.Equal(straight.Select(Function(p) p.X).OrderBy(Function(x) x), turned.Select(Function(p) p.X).OrderBy(Function(x) x))
+        Dim none As _ralleRio.Form1.MyPoint() = Nothing
+        f.TransposePointsToCornerStart(none)
+        Assert.Null(none)
+    End Sub
+
+    <Fact>
+    Public Sub TheLeastSquaresLineIsTheFitOfAllPointsNotTheirEnds()
+        Dim f = MainForm()
+        Dim q = {0, 0.6, 0.6, 0.6, 0}.Select(Function(y, i) New _ralleRio.Form1.MyPoint With {.X = 10 * i, .Y = CSng(y)}).ToArray()
+        Dim l = f.GetLineOfLeastSquares(q)
+        Assert.Equal(0.0, l.a, 3)
+        Assert.Equal(0.36, l.b, 3)
+        Assert.Equal(0.36, l.y1, 3)
+        Assert.Equal(40.0, l.x2, 3)
+    End Sub
+
+    <Fact>
     Public Sub ChangingCal0BeforeAScanIsLoadedDoesNotFail()
         Dim f = MainForm()
         f.Sets = Nothing

@@ -206,7 +206,20 @@ Public Class ScanListTests
         Assert.InRange(Math.Abs(Double.Parse(turn, Globalization.CultureInfo.InvariantCulture)), 1.3, 1.7)
         Assert.NotEmpty(f.Sets(2).pointsForStatsA)
         Assert.Equal(f.Sets(2).pointsForStatsA.Length, f.Sets(2).pointsForStatsB.Length)
+        Assert.Equal(f.Sets(2).pointsForStatsA, f.Sets(2).Clone().pointsForStatsA)
         Assert.Null(f.Sets(1).pointsForStatsA)
+    End Sub
+
+    <Fact>
+    Public Sub TheMergeTurnIsTheMeanOfEachPairsTurnAlsoAcrossPlusOrMinusPi()
+        Dim f = MainForm()
+        Dim line = Function(degrees As Double, inset As Integer) New _ralleRio.Form1.MyLine With {
+            .x2 = CSng(Math.Cos(degrees * Math.PI / 180)), .y2 = CSng(Math.Sin(degrees * Math.PI / 180)), .inset = inset}
+        ' Scan 2's lines at 177 and 179 degrees lie 2 degrees short of scan 1's at 179 and -179.
+        Dim lines = {line(179, 1), line(-179, 1), line(177, 2), line(179, 2)}
+        Dim pairs As New List(Of _ralleRio.Form1.LinePair) From {
+            New _ralleRio.Form1.LinePair With {.L1 = 0, .L2 = 2}, New _ralleRio.Form1.LinePair With {.L1 = 1, .L2 = 3}}
+        Assert.Equal(2.0, CDbl(CallPrivate(f, "ComputeOptimalRotationAngle", lines, pairs, 2)), 3)
     End Sub
 
     <Fact>

@@ -93,6 +93,23 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub ABrokenSettingsFileGivesTheDefaultsAtStartAndLoadSettingsSaysSo()
+        Dim f = LoadedRoom()
+        KeepingSettingsFile(f,
+            Sub()
+                File.WriteAllBytes(f.settingsPath, {1, 2, 3, 4, 5, 6, 7, 8})
+                Using started As New _ralleRio.Form1
+                    Assert.True(started.InitialSettings.succesfulRead)
+                    Assert.Equal("mm", started.UnitsUsed)
+                    Assert.True(started.CheckBox1.Checked)
+                End Using
+                Dim shown = LoadSettings(f)
+                Assert.Single(shown)
+                Assert.Contains("could not be read", shown(0))
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ClosingTheWindowSavesTheSettings()
         Dim f = LoadedRoom()
         Dim was As Boolean = f.CheckBox6.Checked
