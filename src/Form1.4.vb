@@ -143,7 +143,7 @@ Partial Public Class Form1
                         SecondPointOfDimension.selected = True
                     End If
                     If newp.selected Then
-                        If newp.X <> oldp.X AndAlso newp.Y <> oldp.Y Then
+                        If newp.X <> oldp.X OrElse newp.Y <> oldp.Y Then
                             If ActionStage = DimensionMeasure And SecondPointOfDimension.selected Then
                                 Dim st1 As String = My.Resources.SelectTheFirstPointForTheDimension & vbCrLf & My.Resources.TheCursorWillSnapToNearbyPointsHoldShiftToPickAFreePointAnywhere & vbCrLf
                                 Dim dx = Math.Abs(SecondPointOfDimension.X - FirstPointOfDimension.X) * gbUnitsDivision

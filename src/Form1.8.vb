@@ -205,8 +205,8 @@ Partial Public Class Form1
                     done = False
                     B_ = -1
                     ' Walks backward from the last point, q(B2), while the points still lie within
-                    ' TraceMaxDist of the first run, and stops before it reaches that run's last point.
-                    While Not done And B2 + 1 + B_ > lastpoinofline
+                    ' TraceMaxDist of the first run, and stops at the start of the list.
+                    While Not done And B2 + 1 + B_ > 0
                         dd = GetDistanceOfpointFromMyLine(q(B2 + 1 + B_), Gline)
                         If dd < TraceMaxDist Then
                             B_ = B_ - 1

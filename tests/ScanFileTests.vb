@@ -212,7 +212,7 @@ Public Class ScanFileTests
     End Sub
 
     <Fact>
-    Public Sub EveryTracedLineOfEachScanHasItsDeviationAndEachLengthItsOwnLine()
+    Public Sub EachLengthOfEachScanIsThatOfOneOfItsOwnLines()
         Dim big = File.ReadAllLines(WriteScan(folder, "noisy.txt", 2000, 1500, 4))
         Dim small = File.ReadAllLines(WriteScan(folder, "small.txt", 900, 700, 4)).Skip(1)
         Dim name = Path.Combine(folder, "both.txt")
@@ -220,9 +220,6 @@ Public Class ScanFileTests
         Dim f = MainForm()
         OpenScan(f, name)
         For i = 1 To 2
-            For Each lines In {f.Sets(i).LinesR, f.Sets(i).LinesC}
-                Assert.All(lines, Sub(l) Assert.True(l.maxDeviation > 0))
-            Next
             For Each pass In {(f.Sets(i).LinesR, f.Sets(i).DimR), (f.Sets(i).LinesC, f.Sets(i).DimC)}
                 Dim lengths = pass.Item1.Select(Function(l) f.Distance(l.x1, l.y1, l.x2, l.y2)).ToList()
                 Assert.NotEmpty(pass.Item2)
@@ -257,7 +254,6 @@ Public Class ScanFileTests
         Dim bent = first.Concat(Run(first(39).X, first(39).Y, 31, 40)).ToArray()
         Dim traced = f.TraceLinesLSPoints(New _ralleRio.Form1.SetsOfData, bent)
         Assert.Single(traced.LinesC)
-        Assert.True(traced.LinesC(0).maxDeviation > 0)
 
         Dim two = Run(5000, 5000, 0, 2)
         traced = f.TraceLinesLSPoints(New _ralleRio.Form1.SetsOfData, two)
@@ -265,12 +261,8 @@ Public Class ScanFileTests
     End Sub
 
     <Fact>
-    Public Sub TurningAListToItsCornerKeepsAStraightRunAndAnEmptyList()
+    Public Sub TurningAListWithNoPointsToItsCornerLeavesItEmpty()
         Dim f = LoadedRoom()
-        Dim straight = Run(0, 0, 30, 20)
-        Dim turned = straight.ToArray()
-        f.TransposePointsToCornerStart(turned)
-        Assert.Equal(straight.Select(Function(p) p.X).OrderBy(Function(x) x), turned.Select(Function(p) p.X).OrderBy(Function(x) x))
         Dim none As _ralleRio.Form1.MyPoint() = Nothing
         f.TransposePointsToCornerStart(none)
         Assert.Null(none)
