@@ -796,7 +796,6 @@ Partial Public Class Form1
     End Sub
     Private Function ComputeOptimalRotationAngle(ByRef ll() As MyLine, ByRef pairs As List(Of LinePair), rotateSet As Integer) As Single
         Dim sum1 As Double = 0
-        Dim sum0 As Double = 0
         Dim count = 0
 
         For Each p In pairs
