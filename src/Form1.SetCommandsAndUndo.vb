@@ -503,13 +503,9 @@ Partial Public Class Form1
     ''' no visible set is closer than 1e8. Sets must not be Nothing.
     ''' </summary>
     Function GetSelectedSet(ByVal x As Single, ByVal y As Single) As Integer
-        Dim gindex As Integer
-        Dim FIRSTNEAR(100) As MyPoint
         Dim bigxmax As Single, bigxmin As Single, bigymin As Single, bigymax As Single
-        Dim MouseP As MyPoint
         Dim dis As Single
         Dim disSmallest As Single
-        Dim eidos As Integer
         Dim whichstartline As Integer
         Dim set2 As Integer
         bigxmax = x + 600
@@ -549,11 +545,7 @@ Partial Public Class Form1
 
     Public Sub MoveSelectedSet(ByVal x As Single, ByVal y As Single, Optional SaveForUndo1 As Boolean = True)
 
-        Dim whichstartline As Integer, i As Integer
-        Dim MouseP As MyPoint
-        Dim angle As Single
-        Dim dum1 As MyPoint
-        Dim dum2 As MyPoint
+        Dim i As Integer
         ' One undo entry covers the move of every selected set.
         If SaveForUndo1 Then SaveForUndo(True)
         For i = 0 To nselsets
@@ -604,19 +596,12 @@ Partial Public Class Form1
     ''' </summary>
     Function GetSelectedPointFromSelectedSets(ByVal x As Single, ByVal y As Single) As MyPoint
 
-        Dim FIRSTNEAR(100) As MyPoint
-        Dim xxmax As Single, xxmin As Single, yymin As Single, yymax As Single
-        Dim MouseP As MyPoint
         Dim dis As Single
         Dim dismin As Single
-        Dim eidos As Integer
         Dim whichstartline As Integer
-        Dim set2 As Integer, fcount As Integer
+        Dim set2 As Integer
         Dim minpoint As MyPoint
-        Dim ierror As Integer
-        Dim a0, a, b As Single
-        Dim foundPointInRectangle As Boolean
-        Dim gindex As Integer, whichpoint1 As Integer, whichsignal As Integer
+        Dim whichpoint1 As Integer, whichsignal As Integer
         Dim nset As Integer
         Dim p1x As Single, p1y As Single
 
@@ -710,19 +695,12 @@ Partial Public Class Form1
     ''' </summary>
     Function GetselectedPoint(ByVal x As Single, ByVal y As Single) As MyPoint
 
-        Dim FIRSTNEAR(100) As MyPoint
-        Dim xxmax As Single, xxmin As Single, yymin As Single, yymax As Single
-        Dim MouseP As MyPoint
         Dim dis As Single
         Dim dismin As Single
-        Dim eidos As Integer
         Dim whichstartline As Integer
-        Dim set2 As Integer, fcount As Integer
+        Dim set2 As Integer
         Dim minpoint As MyPoint
-        Dim ierror As Integer
-        Dim a0, a, b As Single
-        Dim foundPointInRectangle As Boolean
-        Dim gindex As Integer, whichpoint1 As Integer, whichsignal As Integer
+        Dim whichpoint1 As Integer, whichsignal As Integer
         Dim p1x As Single, p1y As Single
 
         Dim bignumber As Integer = 600
@@ -900,7 +878,7 @@ Partial Public Class Form1
         SaveForUndo(AddIncrementinUndo)
         Dim Delta As Single
         Dim Zero As Single
-        Dim p1 As MyPoint, p2 As MyPoint, p3 As MyPoint
+        Dim p1 As MyPoint, p2 As MyPoint
         p1.X = Sets(rset).mvx
         p1.Y = Sets(rset).mvy
         Zero = Math.Atan2(rto.Y - rbase.Y, rto.X - rbase.X)

@@ -260,7 +260,6 @@ Partial Public Class Form1
                             ' entries. The array is trimmed to the used count after filling.
                             Dim trllUB As Integer = ppUB + 2
                             Dim trp(trllUB) As MyPoint
-                            Dim trpAdded(trllUB) As Boolean
                             Pend = ll.GetUpperBound(0)
 
                             Dim InsetFirstLine As Boolean
@@ -709,17 +708,8 @@ Partial Public Class Form1
     Private Sub MErge_OLD()
         'merge alignement
 
-        Dim arsets(Sets.GetUpperBound(0)) As MyPoint
-        Dim lineloc(500) As Integer
-        Dim linepos(500) As Integer
-        Dim ll(0) As MyLine
-        Dim pp1(0) As MyPoint
-
         Dim indxSet(Sets.GetUpperBound(0)) As Byte
         Dim indxUb As Integer = -1
-        Dim ZoomF As Single = zoomfactor
-        Dim axo As Integer = ax
-        Dim ayo As Integer = ay
         Dim strnm$ = "Merged"
         ' The undo snapshot is saved before the set count is checked, so it exists even when the
         ' merge is refused.
@@ -730,7 +720,6 @@ Partial Public Class Form1
         ' Needs at least two sets after index 0.
         If Sets.GetUpperBound(0) > 1 Then
             ReDim LinesToMerge(200)
-            Dim offs1(0) As MyLine
             Dim lloUB As Integer = -1
             For C = 1 To Sets.GetUpperBound(0)
                 If Sets(C).visible = True Then

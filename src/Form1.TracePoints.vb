@@ -388,33 +388,19 @@ Partial Public Class Form1
     ''' </summary>
     Public Function TraceLinesLSPoints(ByVal initial As SetsOfData, ByVal q() As MyPoint) As SetsOfData
         '------ from set of points q create corresponding lines, angles and dimensions
-        Dim Points() As MyPoint
         Dim L2, Gline, FirstLine As MyLine
         Dim Lines() As MyLine
         ReDim Lines(0)
         Dim lastpoinofline As Integer
-        Dim d1, d2, dmax As Single
+        Dim d1, d2 As Single
         Dim lp, dt As Single
-        Dim Dx As StDimension
         Dim Dimensions(0) As StDimension
-        Dim Adim As StAngleDimension
         Dim Angledim(0) As StAngleDimension
         Dim CenterPoint, ExpectedCenter As Drawing.PointF
-        Dim w, maxd, Da, dfl, dmaxl As Single
-        Dim B, B_, B2, B2_ As Integer
+        Dim dfl, dmaxl As Single
+        Dim B, B_, B2 As Integer
         Dim A_, A, A2, c As Integer
-        Dim newq(), newq1() As MyPoint
-        Dim endofD As Boolean
-        Dim starla, an, startangle, endangle As Single
-        Dim asd As StDimension
-        Dim startline As MyPoint
-        Dim PointFound As Boolean
-        Dim MaxOfLine As Integer
-        Dim Corrs As Single
-        Dim pnow, pstart As MyPoint
-        Dim sd As StDimension
-        Dim fm As Boolean
-        Dim startfrom, en As Integer
+        Dim starla, endangle As Single
         Dim corinpairedline As Boolean
         TraceLinesLSPoints = New SetsOfData
         TraceLinesLSPoints = initial.Clone
@@ -756,7 +742,7 @@ Partial Public Class Form1
 
                 If IsNothing(Dimensions) Then ReDim Dimensions(100)
                 If IsNothing(Angledim) Then ReDim Angledim(100)
-                Dim nod, noa, fi1, fi2, Ad, Dd As Integer
+                Dim nod, noa, Ad, Dd As Integer
                 nod = Dimensions.GetUpperBound(0)
                 noa = Angledim.GetUpperBound(0)
                 Ad = -1
