@@ -372,7 +372,7 @@ Partial Public Class Form1
         'show points
 
 
-        If ActionStage = LineToXAxis Or ActionStage = LineToYAxis Or ActionStage = 5 Then
+        If ActionStage = LineToXAxis Or ActionStage = LineToYAxis Or ActionStage = MovePerpendicular Then
             If Not SelectedLine.inset = -1 Then
                 If isSelected(SelectedLine.inset) Then
                     pn = yellowpen5

@@ -44,7 +44,7 @@ Partial Public Class Form1
     Dim MSFont As New Font("Microsoft Sans Serif", 15)
 
     Public PressedLineYaxis As Boolean = False
-    Public CalAnglesFromFile(Rotate_BasePoint - 1, 1999) As Single
+    Public CalAnglesFromFile(40, 1999) As Single
     Public SelectedSet(400) As Integer ' selected sets
     Public nselsets As Integer = -1 ' if -1 none selected. if >=0 then it's the number of sets selected. Same as HighLightedset
     Public SavedFileName As String = ""
@@ -154,7 +154,7 @@ Partial Public Class Form1
             zoomfactor = xz
             DrawPicture(Nothing, 0, 0)
         End If
-        ActionStage = 0
+        ActionStage = Idle
 
         Label6.Text = ""
     End Sub
@@ -162,7 +162,7 @@ Partial Public Class Form1
     Private Sub Form1_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
         If TypeOf ActiveControl Is TextBox Then Exit Sub
         If TypeOf ActiveControl Is NumericUpDown Then Exit Sub
-        If e.KeyCode = 46 Then
+        If e.KeyCode = Keys.Delete Then
             If IsNothing(Sets) Then
                 Exit Sub
             End If
@@ -275,7 +275,7 @@ Partial Public Class Form1
                         zoomfactor = xz
                         DrawPicture(Nothing, 0, 0)
                     End If
-                    ActionStage = 0
+                    ActionStage = Idle
                     Label6.Text = ""
                     Exit Sub
                 End If
@@ -315,11 +315,11 @@ Partial Public Class Form1
 
             End If
 
-        ElseIf e.KeyCode = 32 Then
+        ElseIf e.KeyCode = Keys.Space Then
             PictureBox1.Select()
             PictureBox1.Focus()
-            If ActionStage = 1 Or ActionStage = 4 Then
-                ActionStage = 2
+            If ActionStage = Selected_Set Or ActionStage = Rotate Then
+                ActionStage = Align
                 Label6.Text = My.Resources.AlignSelect1stSourcePoint
                 If CheckBox3.Checked = False Then
                     CheckBox3.Checked = True
@@ -327,13 +327,13 @@ Partial Public Class Form1
                 End If
                 clearFromToBase()
                 clearSelectedPoints()
-            ElseIf ActionStage = 2 Then
-                ActionStage = 3
+            ElseIf ActionStage = Align Then
+                ActionStage = Move_1
                 Label6.Text = My.Resources.MoveSelectSourcePointOrUseCtrlArrows
                 clearFromToBase()
                 clearSelectedPoints()
-            ElseIf ActionStage = 3 Then
-                ActionStage = 4
+            ElseIf ActionStage = Move_1 Then
+                ActionStage = Rotate
                 Label6.Text = My.Resources.RotateSelectBasePoint
                 clearFromToBase()
                 clearSelectedPoints()
@@ -346,7 +346,7 @@ Partial Public Class Form1
                     RotateSelectedSetsDegrees(p, 90, True)
                     DrawPicture(Nothing, 0, 0)
                 End If
-                ActionStage = 0
+                ActionStage = Idle
                 Label6.Text = My.Resources.YouSelected & getNamesOfSelectedsets() & "." _
                  & Environment.NewLine & My.Resources._1SpaceAlign2SpacesMove3SpacesRotate
             ElseIf ActionStage = LineToYAxis Then
@@ -357,7 +357,7 @@ Partial Public Class Form1
                     RotateSelectedSetsDegrees(p, -90, True)
                     DrawPicture(Nothing, 0, 0)
                 End If
-                ActionStage = 0
+                ActionStage = Idle
                 Label6.Text = My.Resources.YouSelected & getNamesOfSelectedsets() & "." _
                  & Environment.NewLine & My.Resources._1SpaceAlign2SpacesMove3SpacesRotate
             ElseIf ActionStage = CropArea Then
@@ -383,17 +383,16 @@ Partial Public Class Form1
 
             End If
 
-        ElseIf e.KeyCode = 27 Or e.KeyCode = 13 Then  ' ESC key
+        ElseIf e.KeyCode = Keys.Escape Or e.KeyCode = Keys.Enter Then
             HandleEscapeFromAnywhere()
-        ElseIf e.KeyCode = 40 And My.Computer.Keyboard.CtrlKeyDown Then  '40 :ctrl+arrow down              
-            If nselsets <> -1 And (ActionStage = 3 Or ActionStage = Move_2) Then
+        ElseIf e.KeyCode = Keys.Down And My.Computer.Keyboard.CtrlKeyDown Then
+            If nselsets <> -1 And (ActionStage = Move_1 Or ActionStage = Move_2) Then
                 MoveSelectedSet(0, 1, False)
                 DrawPicture(Nothing, 0, 0)
             End If
-        ElseIf e.KeyCode = 37 And My.Computer.Keyboard.CtrlKeyDown Then
-            '  37: ctrl+left arrow
+        ElseIf e.KeyCode = Keys.Left And My.Computer.Keyboard.CtrlKeyDown Then
             If nselsets <> -1 Then
-                If ActionStage = 3 Or ActionStage = Move_2 Then
+                If ActionStage = Move_1 Or ActionStage = Move_2 Then
                     MoveSelectedSet(1, 0, False)
                     DrawPicture(Nothing, 0, 0)
                 ElseIf ActionStage = Rotate_BasePoint Then
@@ -410,14 +409,14 @@ Partial Public Class Form1
                 End If
             End If
 
-        ElseIf e.KeyCode = 38 And My.Computer.Keyboard.CtrlKeyDown Then  '38 :ctrl+arrow up         
-            If nselsets <> -1 And (ActionStage = 3 Or ActionStage = Move_2) Then
+        ElseIf e.KeyCode = Keys.Up And My.Computer.Keyboard.CtrlKeyDown Then
+            If nselsets <> -1 And (ActionStage = Move_1 Or ActionStage = Move_2) Then
                 MoveSelectedSet(0, -1, False)
                 DrawPicture(Nothing, 0, 0)
             End If
-        ElseIf e.KeyCode = 39 And My.Computer.Keyboard.CtrlKeyDown Then  '39 :ctrl+arrow right
+        ElseIf e.KeyCode = Keys.Right And My.Computer.Keyboard.CtrlKeyDown Then
             If nselsets <> -1 Then
-                If ActionStage = 3 Or ActionStage = Move_2 Then
+                If ActionStage = Move_1 Or ActionStage = Move_2 Then
                     MoveSelectedSet(-1, 0, False)
                     DrawPicture(Nothing, 0, 0)
                 ElseIf ActionStage = Rotate_BasePoint Then

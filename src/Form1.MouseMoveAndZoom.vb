@@ -20,7 +20,7 @@ Partial Public Class Form1
         End If
         ' Line picking runs in the two axis stages and in stage 5; every other stage falls through
         ' to dimension snapping or point highlighting.
-        If ActionStage = LineToYAxis Or ActionStage = LineToXAxis Or ActionStage = 5 Then
+        If ActionStage = LineToYAxis Or ActionStage = LineToXAxis Or ActionStage = MovePerpendicular Then
             If Not IsNothing(Sets) Then
 
                 Dim i, j, c, ff As Integer
@@ -452,7 +452,7 @@ Partial Public Class Form1
             ' If the array has a single element, set it to Nothing and stop
             If ManualDimensions.Length = 1 Then
                 ManualDimensions = Nothing
-                ActionStage = 0
+                ActionStage = Idle
                 Label6.Text = "" ' Clear the label text
                 Exit Sub
             Else

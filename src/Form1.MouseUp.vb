@@ -80,11 +80,11 @@ Partial Public Class Form1
                 x1 = transScrToRealX(LocalMousePosition.X)
                 y1 = transScrToRealy(LocalMousePosition.Y, 2)
 
-                If ActionStage = 2 Then
+                If ActionStage = Align Then
                     PointToMoveFrom = GetSelectedPointFromSelectedSets(x1, y1)
                     If PointToMoveFrom.Signal > 0 Then ActionStage = Align_1_fromSet_1 : Label6.Text = My.Resources.AlignSelect1stDestinationPoint
 
-                ElseIf ActionStage = 76 Then
+                ElseIf ActionStage = DimensionDelete Then
                     SaveForUndo(True)
                     index = GetSelectedManualDimension(LocalMousePosition.X, LocalMousePosition.Y, zoomfactor, ax, ay)
                     DeleteManualDimension(index)
@@ -142,7 +142,7 @@ Partial Public Class Form1
                             End If
 
                             If ActionStage <> DimensionMeasure Then
-                                ActionStage = 0
+                                ActionStage = Idle
                             Else
                                 ' Measure mode stays active. The finished pair is kept as
                                 ' Previous* for display, and both points are reset to unselected
@@ -164,7 +164,7 @@ Partial Public Class Form1
 
                 ElseIf ActionStage = LineToXAxis Then
 
-                    ActionStage = 0
+                    ActionStage = Idle
                     Label6.Text = ""
                     dy = SelectedLine.y2 - SelectedLine.y1
                     dx = SelectedLine.x2 - SelectedLine.x1
@@ -182,7 +182,7 @@ Partial Public Class Form1
 
                 ElseIf ActionStage = LineToYAxis Then
 
-                    ActionStage = 0
+                    ActionStage = Idle
                     Label6.Text = ""
                     dy = SelectedLine.y2 - SelectedLine.y1
                     dx = SelectedLine.x2 - SelectedLine.x1
@@ -215,7 +215,7 @@ Partial Public Class Form1
                     pointToMoveTo = GetselectedPoint(x1, y1)
                     If pointToMoveTo.Signal > 0 Then
 
-                        ActionStage = 1
+                        ActionStage = Selected_Set
 
                         If nselsets <> -1 Then
 
@@ -232,7 +232,7 @@ Partial Public Class Form1
                         clearFromToBase()
                     End If
 
-                ElseIf ActionStage = 3 Then
+                ElseIf ActionStage = Move_1 Then
 
                     mindist = 100000000.0F
                     mindex = -1
@@ -276,7 +276,7 @@ Partial Public Class Form1
                     pointToMoveTo = GetselectedPoint(x1, y1)
                     If pointToMoveTo.Signal > 0 Then
 
-                        ActionStage = 1
+                        ActionStage = Selected_Set
 
                         If nselsets <> -1 Then
 
@@ -290,7 +290,7 @@ Partial Public Class Form1
 
                     End If
 
-                ElseIf ActionStage = 4 Then
+                ElseIf ActionStage = Rotate Then
 
                     Basepoint = GetselectedPoint(x1, y1)
 
@@ -308,7 +308,7 @@ Partial Public Class Form1
                     pointToMoveTo = GetselectedPoint(x1, y1)
                     If pointToMoveTo.Signal > 0 Then
 
-                        ActionStage = 1
+                        ActionStage = Selected_Set
 
                         For j = 0 To nselsets
                             rotateset(SelectedSet(j), Basepoint, PointToMoveFrom, pointToMoveTo, True)
@@ -321,7 +321,7 @@ Partial Public Class Form1
                         DrawPicture(Nothing, 0, 0)
                     End If
 
-                ElseIf ActionStage = 5 And e.Button = MouseButtons.Left And Not (SelectedLine.inset = -1) Then
+                ElseIf ActionStage = MovePerpendicular And e.Button = MouseButtons.Left And Not (SelectedLine.inset = -1) Then
 
                     ' The undo snapshot is taken once when the line is chosen, before any
                     ' perpendicular or parallel move.
@@ -386,7 +386,7 @@ Partial Public Class Form1
                 ElseIf ActionStage = LineToXAxis Or ActionStage = DimensionStart Then
 
 
-                    If ActionStage <> LineToXAxis And ActionStage <> LineToYAxis And ActionStage <> 5 Then
+                    If ActionStage <> LineToXAxis And ActionStage <> LineToYAxis And ActionStage <> MovePerpendicular Then
 
                         ' Without Shift a click replaces the selection. With Shift the set is
                         ' added unless it is already listed.
@@ -476,7 +476,7 @@ Partial Public Class Form1
 
                     End If
 
-                ElseIf ActionStage <> LineToXAxis And ActionStage <> LineToYAxis And ActionStage <> 5 Then
+                ElseIf ActionStage <> LineToXAxis And ActionStage <> LineToYAxis And ActionStage <> MovePerpendicular Then
 
                     If My.Computer.Keyboard.ShiftKeyDown = False Then nselsets = -1
                     Dim index2 = GetSelectedSet(x1, y1)
@@ -494,7 +494,7 @@ Partial Public Class Form1
                         Label6.Text = My.Resources.YouSelected + getNamesOfSelectedsets()
                         ' Selecting a new set by a plain click returns to stage 1, where the
                         ' prompt offers align, move and rotate.
-                        ActionStage = 1
+                        ActionStage = Selected_Set
                         DrawPicture(Nothing, 0, 0)
                     End If
                 End If

@@ -533,7 +533,7 @@ Partial Public Class Form1
             changeUnits("mm")
         End Try
 
-        ActionStage = 0
+        ActionStage = Idle
         Label6.Text = ""
 
         Do While wuseful < sf.GetUpperBound(0)

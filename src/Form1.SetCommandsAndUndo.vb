@@ -976,7 +976,7 @@ Partial Public Class Form1
 
         If nselsets > -1 Then
             ' ActionStage 5 waits for the line the sets will move perpendicular to.
-            ActionStage = 5
+            ActionStage = MovePerpendicular
             Label6.Text = My.Resources.MovePerpendicularToLineSelectLine
             SaveForUndo(True)
             ReDim originalSetBefore(nselsets)

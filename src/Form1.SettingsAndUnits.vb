@@ -572,7 +572,7 @@ Partial Public Class Form1
 
 
     Public Sub ResetActionStage()
-        ActionStage = 0
+        ActionStage = Idle
         HideMovePerpendicularControlsAndLabel(True)
         Label6.Text = ""
     End Sub

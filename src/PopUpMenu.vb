@@ -98,7 +98,7 @@ Public Class PopUpMenu
     End Sub
 
     Private Sub Button14_Click(sender As Object, e As EventArgs) Handles Button14.Click
-        Form1.ActionStage = 71
+        Form1.ActionStage = Form1.DimensionAddHor
         Form1.Label6.Text = My.Resources.SelectTheFirstPointForTheDimension + vbCrLf + My.Resources.TheCursorWillSnapToNearbyPointsHoldShiftToPickAFreePointAnywhere
         Form1.FirstPointOfDimension.selected = False
         Form1.FirstPointOfDimension.Signal = -1000
@@ -108,7 +108,7 @@ Public Class PopUpMenu
     End Sub
 
     Private Sub Button17_Click(sender As Object, e As EventArgs) Handles Button17.Click
-        Form1.ActionStage = 72
+        Form1.ActionStage = Form1.DimensionAddVer
         Form1.Label6.Text = My.Resources.SelectTheFirstPointForTheDimension + vbCrLf + My.Resources.TheCursorWillSnapToNearbyPointsHoldShiftToPickAFreePointAnywhere
         Form1.FirstPointOfDimension.selected = False
         Form1.FirstPointOfDimension.Signal = -1000
@@ -118,7 +118,7 @@ Public Class PopUpMenu
     End Sub
 
     Private Sub Button16_Click(sender As Object, e As EventArgs) Handles Button16.Click
-        Form1.ActionStage = 74
+        Form1.ActionStage = Form1.DimensionAddAli
         Form1.Label6.Text = My.Resources.SelectTheFirstPointForTheDimension + vbCrLf + My.Resources.TheCursorWillSnapToNearbyPointsHoldShiftToPickAFreePointAnywhere
         Form1.FirstPointOfDimension.selected = False
         Form1.FirstPointOfDimension.Signal = -1000
@@ -128,7 +128,7 @@ Public Class PopUpMenu
     End Sub
 
     Private Sub Button15_Click(sender As Object, e As EventArgs) Handles Button15.Click
-        Form1.ActionStage = 73
+        Form1.ActionStage = Form1.DimensionMeasure
         Form1.Label6.Text = My.Resources.SelectTheFirstPointForTheDimension + vbCrLf + My.Resources.TheCursorWillSnapToNearbyPointsHoldShiftToPickAFreePointAnywhere
         Form1.FirstPointOfDimension.selected = False
         Form1.FirstPointOfDimension.Signal = -1000
@@ -140,7 +140,7 @@ Public Class PopUpMenu
     End Sub
 
     Private Sub Button18_Click(sender As Object, e As EventArgs) Handles Button18.Click
-        Form1.ActionStage = 76
+        Form1.ActionStage = Form1.DimensionDelete
         Form1.Label6.Text = My.Resources.SelectADimensionToDeletePressEscToExitCommand
         Me.Close()
     End Sub
