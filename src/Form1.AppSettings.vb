@@ -4,10 +4,10 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Private Async Sub Form1_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        ' aa runs on a pool thread so the form stays responsive; the await resumes on the UI
-        ' thread, so drawing starts only after aa finishes. An exception from aa surfaces here
-        ' unhandled.
-        Await Task.Run(AddressOf aa)
+        ' PrepareLettersAndTempFolder runs on a pool thread so the form stays responsive; the await
+        ' resumes on the UI thread, so drawing starts only after it finishes. An exception from it
+        ' surfaces here unhandled.
+        Await Task.Run(AddressOf PrepareLettersAndTempFolder)
         DrawPicture(Nothing, 0, 0)
 
 

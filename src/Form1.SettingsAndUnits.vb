@@ -578,7 +578,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub BTN_Merge_Click(sender As Object, e As EventArgs) Handles BTN_Merge.Click
-        MErge_OLD()
+        MergeVisibleSets()
     End Sub
 
     <System.Diagnostics.DebuggerNonUserCode()>

@@ -705,7 +705,7 @@ Partial Public Class Form1
     End Function
 
 
-    Private Sub MErge_OLD()
+    Private Sub MergeVisibleSets()
         'merge alignement
 
         Dim indxSet(Sets.GetUpperBound(0)) As Byte
