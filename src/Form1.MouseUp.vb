@@ -453,7 +453,7 @@ Partial Public Class Form1
                                 ' Rebuilds the list without every note lying within 0.1 units of
                                 ' the chosen note, so notes stacked on the same spot go together.
                                 ' The chosen note itself is dropped because its distance is 0.
-                                If CSng(Distance(an.px, an.py, Sets(y).notes(i).px, Sets(y).notes(i).py)) > 0.1 Then
+                                If Distance(an.px, an.py, Sets(y).notes(i).px, Sets(y).notes(i).py) > 0.1 Then
                                     counter += 1
                                     a7(counter) = Sets(y).notes(i).Clone
                                 End If

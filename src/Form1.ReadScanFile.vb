@@ -428,7 +428,7 @@ Partial Public Class Form1
         AllpointsinLine = True
         Dim st As Integer = l.first
         Do While st <= l.last And AllpointsinLine
-            If CSng(GetDistanceOfpointFromMyLine(points(st), l)) > TraceMaxDist Then
+            If GetDistanceOfpointFromMyLine(points(st), l) > TraceMaxDist Then
                 AllpointsinLine = False
             End If
             st += 1

@@ -421,8 +421,8 @@ Partial Public Class Form1
 
     Public Sub UndoToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UndoToolStripMenuItem.Click
         LoadForUndo(False)
-        ' Nothing is 0 for a Byte, which cancels any pending multi-click action after undo.
-        ActionStage = Nothing
+        ' Idle cancels any pending multi-click action after undo.
+        ActionStage = Idle
         HideMovePerpendicularControlsAndLabel(False)
     End Sub
 
@@ -479,8 +479,7 @@ Partial Public Class Form1
         Dim LoadIndex As Integer = UndoIndex
         LoadIndex = LoadIndex + 1
         If LoadIndex > 300 Then LoadIndex = 1
-        Dim strIndex As String = CStr(LoadIndex)
-        Dim localfilename = Path.Combine(undofolder, "Undo" & strIndex & ".dat")
+        Dim localfilename = Path.Combine(undofolder, "Undo" & LoadIndex.ToString & ".dat")
         If My.Computer.FileSystem.FileExists(localfilename) Then
             Try
                 openDATFile(localfilename, False, True)

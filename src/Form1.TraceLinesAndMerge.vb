@@ -108,7 +108,7 @@ Partial Public Class Form1
                                             ' point within TraceMaxDist of L2.
                                             If (i - Pstart = 2) Then
                                                 If Distance(pp(i), pp(i - 1)) < Distance(pp(Pstart + 1), pp(Pstart)) * 4 Then
-                                                    If CSng(GetDistanceOfpointFromMyLine(pp(Pstart + 1), L2)) < TraceMaxDist Then
+                                                    If GetDistanceOfpointFromMyLine(pp(Pstart + 1), L2) < TraceMaxDist Then
                                                         isAccepted = True
                                                     End If
                                                 End If
@@ -135,7 +135,7 @@ Partial Public Class Form1
                                                 ' dropped if it lies off the line refitted without
                                                 ' it.
                                                 llll = GetLeastSquareLine(pp, Pstart + 1, i)
-                                                If CSng(GetDistanceOfpointFromMyLine(pp(Pstart), llll)) > TraceMaxDist Then
+                                                If GetDistanceOfpointFromMyLine(pp(Pstart), llll) > TraceMaxDist Then
                                                     Pstart = Pstart + 1
                                                 End If
                                             End If
@@ -213,7 +213,7 @@ Partial Public Class Form1
                                             ' than to its own fit (which leaves out that last
                                             ' point), the boundary moves back one index. Both
                                             ' lines are then refitted.
-                                            If CSng(GetDistanceOfpointFromMyLine(pp(ll(mmm).last), dl2)) < dev1 Then
+                                            If GetDistanceOfpointFromMyLine(pp(ll(mmm).last), dl2) < dev1 Then
                                                 ll(mmm).last = ll(mmm).last - 1
                                                 ll(mmm + 1).first = ll(mmm + 1).first - 1
                                                 If ll(mmm + 1).last - ll(mmm + 1).first > 1 Then
