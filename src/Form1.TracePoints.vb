@@ -402,7 +402,6 @@ Partial Public Class Form1
         Dim A_, A, A2, c As Integer
         Dim starla, endangle As Single
         Dim corinpairedline As Boolean
-        TraceLinesLSPoints = New SetsOfData
         TraceLinesLSPoints = initial.Clone
 
         If IsNothing(q) = False Then '--- quality control to avoid errors in scanning//---
