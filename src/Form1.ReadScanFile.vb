@@ -308,7 +308,7 @@ Partial Public Class Form1
 
 
     End Function
-    Private Sub Me_ResizeEnd(sender As Object, e As EventArgs) Handles Me.Resize
+    Private Sub Form1_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         DrawPicture(Nothing, 0, 0)
     End Sub
 

@@ -136,7 +136,7 @@ Public Class ScanColorForm
     End Sub
 
 
-    Private Sub FormScanColorDialog_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
+    Private Sub ScanColorForm_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
         If e.KeyCode = Keys.Escape Then 'User pressed Escape
             ' Restore the original colors
             For i As Integer = 1 To Form1.Sets.GetUpperBound(0)

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 4: project files, the undo ring, DXF export and the DXF settings dialog.
+''' Project files, the undo ring, DXF export and the DXF settings dialog.
 ''' </summary>
 <Collection("Form1")>
 Public Class ProjectTests

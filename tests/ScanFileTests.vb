@@ -1,7 +1,7 @@
 Imports System.Globalization
 
 ''' <summary>
-''' Issue 3: scan files (open, drop, recent files, import, thumbnails) and the view and filter
+''' Scan files (open, drop, recent files, import, thumbnails) and the view and filter
 ''' controls, through the handlers the window wires.
 ''' </summary>
 <Collection("Form1")>

@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.Drawing
 
 ''' <summary>
-''' Issue 5: selecting scans on the drawing and in the sets list, the two menus, rename, colours,
+''' Selecting scans on the drawing and in the sets list, the two menus, rename, colours,
 ''' hide/show, delete, merge and analyze. ListView item i stands for Sets(i + 1).
 ''' </summary>
 <Collection("Form1")>
@@ -188,7 +188,7 @@ Public Class ScanListTests
             Assert.Equal(Color.Blue.ToArgb, f.Sets(2).colorPoints)
             Assert.Equal(If(c.CheckBoxSame.Checked, Color.Blue, Color.LightBlue).ToArgb, f.Sets(2).colorLines)
 
-            CallPrivate(c, "FormScanColorDialog_KeyDown", c, New KeyEventArgs(Keys.Escape))
+            CallPrivate(c, "ScanColorForm_KeyDown", c, New KeyEventArgs(Keys.Escape))
             Assert.Equal(oldPoints, {f.Sets(1).colorPoints, f.Sets(2).colorPoints})
             Assert.Equal(oldLines, {f.Sets(1).colorLines, f.Sets(2).colorLines})
             Assert.False(c.Visible)
